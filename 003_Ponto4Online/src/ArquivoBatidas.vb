@@ -39,13 +39,13 @@ Class ArquivoBatidas
     Public Sub Salvar()
         ' The lock is on the type, so instances saving at the same time write one after another.
         SyncLock GetType(ArquivoBatidas)
-            If Not IO.Directory.Exists(CaminhoAplicacao & "Recebidos\") Then
-                IO.Directory.CreateDirectory(CaminhoAplicacao & "Recebidos\")
+            If Not IO.Directory.Exists(Online.CaminhoAplicacao & "Recebidos\") Then
+                IO.Directory.CreateDirectory(Online.CaminhoAplicacao & "Recebidos\")
             End If
             Dim linha As New Text.StringBuilder
             ' The file is named to the second and opened for append, so two saves in the same
             ' second share one file. Code page 1252 is single-byte, so each character is one byte.
-            Using ar As New IO.StreamWriter(CaminhoAplicacao & _
+            Using ar As New IO.StreamWriter(Online.CaminhoAplicacao & _
                 "Recebidos\" & Now.ToString("dd-MM-yyyy HH-mm-ss") & ".txt", True, _
                 Text.Encoding.GetEncoding(1252))
 

@@ -39,7 +39,7 @@ Public Class BiometriaGalnelia
     Private m_listaTemplates As New List(Of DadosTemplateOnline)
     Private m_fazerCadastramentoDigital As Boolean
     Private m_campoDigital As String
-    Private m_canalFactory As ChannelFactory(Of WatchComm.IServidorComunicacao)
+    Private m_canalFactory As ChannelFactory(Of IServidorComunicacao)
 
     Private Class DadosTemplateOnline
 
@@ -881,7 +881,7 @@ Public Class BiometriaGalnelia
 
     End Class
 
-    Private Function CriaCanalComunicacaoOnline() As WatchComm.IServidorComunicacao
+    Private Function CriaCanalComunicacaoOnline() As IServidorComunicacao
 
         Dim servidor As String = m_consultas.LerConfig("IPServidor")
         Dim portaTcp As New System.ServiceModel.NetTcpBinding
@@ -892,7 +892,7 @@ Public Class BiometriaGalnelia
         portaTcp.MaxBufferSize = 1024 * 1024
         portaTcp.MaxReceivedMessageSize = portaTcp.MaxBufferSize
         portaTcp.ReaderQuotas.MaxArrayLength = portaTcp.MaxBufferSize
-        m_canalFactory = New DuplexChannelFactory(Of WatchComm.IServidorComunicacao)(New ComunicacaoCallback, portaTcp, "net.tcp://" & servidor)
+        m_canalFactory = New DuplexChannelFactory(Of IServidorComunicacao)(New ComunicacaoCallback, portaTcp, "net.tcp://" & servidor)
         Return m_canalFactory.CreateChannel
 
     End Function
@@ -914,7 +914,7 @@ Public Class BiometriaGalnelia
                 dadosTemplate.MensagemFalha = m_traducao.TraduzPalavra("O serviço online deve estar ativo para a captura de biometrias")
                 Return dadosTemplate
             End If
-            Dim canal As WatchComm.IServidorComunicacao = CriaCanalComunicacaoOnline()
+            Dim canal As IServidorComunicacao = CriaCanalComunicacaoOnline()
             Dim pronto As Boolean = False
             canal.BeginCapturarUmaDigital(templateComparar, m_fazerCadastramentoDigital, Sub(e As IAsyncResult)
                                                                                              dadosTemplate = canal.EndCapturarUmaDigital(e)
@@ -948,7 +948,7 @@ Public Class BiometriaGalnelia
 
         Dim achou As Boolean = False
         Try
-            Dim canal As WatchComm.IServidorComunicacao = CriaCanalComunicacaoOnline()
+            Dim canal As IServidorComunicacao = CriaCanalComunicacaoOnline()
             achou = canal.ConferirDigital(template, digitalId)
             FecharCanalComunicacaoOnline()
 
@@ -964,7 +964,7 @@ Public Class BiometriaGalnelia
         Try
             If Not ServicoRodando() Then Return
 
-            Dim canal As WatchComm.IServidorComunicacao = CriaCanalComunicacaoOnline()
+            Dim canal As IServidorComunicacao = CriaCanalComunicacaoOnline()
             canal.CancelarCapturarUmaDigital()
             FecharCanalComunicacaoOnline()
 
@@ -991,7 +991,7 @@ Public Class BiometriaGalnelia
 
         Dim resultado As String = ""
         Try
-            Dim canal As WatchComm.IServidorComunicacao = CriaCanalComunicacaoOnline()
+            Dim canal As IServidorComunicacao = CriaCanalComunicacaoOnline()
             resultado = canal.RetornarConfiguracaoSecBio
             FecharCanalComunicacaoOnline()
 

@@ -1,7 +1,7 @@
 Imports Ponto4DLL
 Imports Ponto4Online.HenryPrismaPrimme
-Imports Secullum.Com8x.Comunicacao8x
-Imports Secullum.WatchComm.Comunicacao
+Imports Galnelia.Com8x.Comunicacao8x
+Imports Galnelia.WatchComm.Comunicacao
 Imports System.IO
 Imports System.ServiceModel
 Imports System.Text
@@ -135,7 +135,7 @@ Public Class Online
             End If
 
         Catch ex As Exception
-            GravaLog(ex)
+            Log.GravaLog(ex)
         End Try
 
     End Sub
@@ -271,7 +271,7 @@ Public Class Online
             mSERVICE_HOST.Open()
 
         Catch ex As Exception
-            GravaLog(ex)
+            Log.GravaLog(ex)
         End Try
 
     End Sub
@@ -301,7 +301,7 @@ Public Class Online
             End Using
 
         Catch ex As Exception
-            GravaLog(ex)
+            Log.GravaLog(ex)
         End Try
 
     End Sub
@@ -373,7 +373,7 @@ Public Class Online
             equipamentos.Clear()
 
         Catch ex As Exception
-            GravaLog(ex)
+            Log.GravaLog(ex)
         End Try
 
     End Sub
@@ -393,7 +393,7 @@ Public Class Online
             log_comu.SalvarLinha(LogComunicacao.TipoRegistro.Evento, "Finaliza - Equipamento: " & equipamentos(IndiceEquipamento).Codigo)
 
         Catch ex As Exception
-            GravaLog(ex)
+            Log.GravaLog(ex)
         End Try
 
     End Sub
@@ -552,7 +552,7 @@ Public Class Online
             ArquivoOnline.Salvar()
 
         Catch ex As Exception
-            GravaLog(ex)
+            Log.GravaLog(ex)
         End Try
 
     End Sub
@@ -605,7 +605,7 @@ Public Class Online
                 log_comu.SalvarLinha(LogComunicacao.TipoRegistro.Enviados, CInt(equipamentos(indexEquip).Codigo).ToString("000") & " " & Resposta.Mensagem & " " & Acesso)
             End If
         Catch ex As Exception
-            GravaLog(ex)
+            Log.GravaLog(ex)
         End Try
 
     End Sub
@@ -633,7 +633,7 @@ Public Class Online
             End If
 
         Catch ex As Exception
-            GravaLog(ex)
+            Log.GravaLog(ex)
         End Try
 
     End Sub
@@ -713,7 +713,7 @@ Public Class Online
         Select Case CInt(dr.Item("tipo_com"))
             Case 0 ' Serial
                 If Not Serial485 Then
-                    threadIndice = oKernel(CByte(dr.Item("codigo")), "COM" & dr.Item("porta_com").ToString, _
+                    threadIndice = oKernel.AdicionaCardSerial(CByte(dr.Item("codigo")), "COM" & dr.Item("porta_com").ToString, _
                                            velocidade, ip7x, ModoComunicacao)
                 Else
                     threadIndice = oKernel.AdicionaCardSerial485(CByte(dr.Item("codigo")), "COM" & dr.Item("porta_com").ToString, velocidade, ip7x, ModoComunicacao)
@@ -810,7 +810,7 @@ Public Class Online
             thrCARREGA_DIGITAIS.Join()
             thrCARREGA_DIGITAIS = Nothing
         Catch ex As Exception
-            GravaLog(ex)
+            Log.GravaLog(ex)
         Finally
             tmrDigitais.Start()
         End Try
@@ -833,7 +833,7 @@ Public Class Online
             ArquivoOnline.Salvar()
 
         Catch ex As Exception
-            GravaLog(ex)
+            Log.GravaLog(ex)
         End Try
 
     End Sub
@@ -867,7 +867,7 @@ Public Class Online
             End If
 
         Catch ex As Exception
-            GravaLog(ex)
+            Log.GravaLog(ex)
         End Try
 
     End Sub
@@ -895,7 +895,7 @@ Public Class Online
             End If
 
         Catch ex As Exception
-            GravaLog(ex)
+            Log.GravaLog(ex)
         End Try
 
     End Sub
@@ -978,7 +978,7 @@ Public Class Online
             End SyncLock
 
         Catch ex As Exception
-            GravaLog(ex)
+            Log.GravaLog(ex)
         End Try
 
     End Sub
@@ -1003,7 +1003,7 @@ Public Class Online
             End SyncLock
 
         Catch ex As Exception
-            GravaLog(ex)
+            Log.GravaLog(ex)
         End Try
 
     End Sub
@@ -1052,7 +1052,7 @@ Public Class Online
             End While
 
         Catch ex As Exception
-            GravaLog(ex)
+            Log.GravaLog(ex)
         End Try
 
     End Sub
@@ -1084,7 +1084,7 @@ Public Class Online
             End If
 
         Catch ex As Exception
-            GravaLog(ex)
+            Log.GravaLog(ex)
         End Try
 
     End Sub
@@ -1108,7 +1108,7 @@ Public Class Online
 
                 If Not erro Is Nothing AndAlso erro.Length > 0 Then
                     Dim erroReconexao As Exception = New Exception("Tentativa de reconexão - " + erro)
-                    GravaLog(erroReconexao)
+                    Log.GravaLog(erroReconexao)
                 Else
                     Exit Do
                 End If
@@ -1123,7 +1123,7 @@ Public Class Online
             Loop
 
         Catch ex As Exception
-            GravaLog(ex)
+            Log.GravaLog(ex)
         End Try
 
     End Sub
@@ -1476,7 +1476,7 @@ Public Class Online
                                                 retorno = Comu(dados)
                                             End If
                                         Catch ex As Exception
-                                            GravaLog(ex)
+                                            Log.GravaLog(ex)
                                             retorno.Erro = True
                                             retorno.Mensagem = "Houve um erro na comunicação: " + ex.Message
                                         Finally
@@ -1503,7 +1503,7 @@ Public Class Online
                                                     End If
                                                 End If
                                             Catch ex As Exception
-                                                GravaLog(ex)
+                                                Log.GravaLog(ex)
                                             End Try
                                         End Try
                                     End Sub)
@@ -2835,14 +2835,14 @@ Public Class Online
             AvisoComunicacao(equipamentos.Count - 1)
 
         Catch ex As Exception
-            GravaLog(ex)
+            Log.GravaLog(ex)
         End Try
     End Sub
 #End Region
 
 #Region "Biometria ZK Secullum"
 
-    Private WithEvents _biometriaSecullum As BiometriaSecullum
+    Private WithEvents _biometriaSecullum As BiometriaGalnelia
 
     Public Sub InsereEquipamentoSecbio(ByVal dr As DataRow)
         Try
@@ -2856,7 +2856,7 @@ Public Class Online
                                                           .Conectado = False}
 
             If _biometriaSecullum Is Nothing Then
-                _biometriaSecullum = New BiometriaSecullum(Online.CaminhoAplicacao)
+                _biometriaSecullum = New BiometriaGalnelia(Online.CaminhoAplicacao)
             End If
 
             novoEquipamento.ComunicacaoEquipamento = _biometriaSecullum
@@ -2871,7 +2871,7 @@ Public Class Online
             equipamentos.Add(novoEquipamento)
 
         Catch ex As Exception
-            GravaLog(ex)
+            Log.GravaLog(ex)
         End Try
     End Sub
 
@@ -2906,7 +2906,7 @@ Public Class Online
             m_gerenciadorWatchComm(novoEquipamento.ID).IniciarOnline()
 
         Catch ex As Exception
-            GravaLog(ex)
+            Log.GravaLog(ex)
         End Try
     End Sub
 #End Region
@@ -2938,7 +2938,7 @@ Public Class Online
             InsereRegistro(datahora, hora, pis, equipamentos(equipamentoIndex).ID, False, "0", flag, True)
             log_comu.SalvarLinha(pis, datahora, hora, CByte(equipamentos(equipamentoIndex).Codigo), False, 0, False, False, True)
         Catch ex As Exception
-            GravaLog(ex)
+            Log.GravaLog(ex)
         End Try
     End Sub
 
@@ -2952,18 +2952,18 @@ Public Class Online
                 AvisoComunicacao(indexEquipamento)
             End If
         Catch ex As Exception
-            GravaLog(ex)
+            Log.GravaLog(ex)
         End Try
     End Sub
 
     Public Sub GerouException(ByVal codigoEquipamento As String, ByVal excecao As Exception)
         Try
-            GravaLog(excecao)
+            Log.GravaLog(excecao)
             Dim indexEquipamento As Integer = RetornaIndiceEquipamento(codigoEquipamento)
             If indexEquipamento = -1 Then Exit Sub
             log_comu.SalvarLinha(LogComunicacao.TipoRegistro.Evento, equipamentos(indexEquipamento).Codigo.PadLeft(5) & " - Houve um erro na comunicação")
         Catch ex As Exception
-            GravaLog(ex)
+            Log.GravaLog(ex)
         End Try
     End Sub
 
@@ -3032,7 +3032,7 @@ Public Class Online
 
         Dim thrCapturarDigital As New Thread(
            Sub()
-               Dim resultado As BiometriaSecullum.TemplateScanner = CapturarUmaDigital(templateComparar, fazerCadastramento)
+               Dim resultado As BiometriaGalnelia.TemplateScanner = CapturarUmaDigital(templateComparar, fazerCadastramento)
 
                'Cria a instância do resultado assíncrono
                Dim resultadoAssincrono As New ResultadoCapturarDigitalAsync
@@ -3046,8 +3046,8 @@ Public Class Online
         Return Nothing
     End Function
 
-    Public Function CapturarUmaDigital(ByVal templateComparar As Byte(), ByVal fazerCadastramento As Boolean) As BiometriaSecullum.TemplateScanner Implements IServidorComunicacao.CapturarUmaDigital
-        Dim resultado As New BiometriaSecullum.TemplateScanner
+    Public Function CapturarUmaDigital(ByVal templateComparar As Byte(), ByVal fazerCadastramento As Boolean) As BiometriaGalnelia.TemplateScanner Implements IServidorComunicacao.CapturarUmaDigital
+        Dim resultado As New BiometriaGalnelia.TemplateScanner
         resultado = _biometriaSecullum.CapturarUmaDigital(templateComparar, fazerCadastramento)
         If Not resultado.Imagem Is Nothing Then
             'Passa a imagem para array de byte, para que possa ser enviada
@@ -3071,7 +3071,7 @@ Public Class Online
         Return _biometriaSecullum.RetornarConfiguracao()
     End Function
 
-    Public Function EndCapturarUmaDigital(ByVal resultado As IAsyncResult) As BiometriaSecullum.TemplateScanner Implements IServidorComunicacao.EndCapturarUmaDigital
+    Public Function EndCapturarUmaDigital(ByVal resultado As IAsyncResult) As BiometriaGalnelia.TemplateScanner Implements IServidorComunicacao.EndCapturarUmaDigital
 
         Return CType(resultado, ResultadoCapturarDigitalAsync).ResultadoCaptura
 
@@ -3090,7 +3090,7 @@ Public Class Online
 #End Region
 
 #Region "Bio Henry"
-    Public Function Conectar(ByVal configuracao As String) As Secullum.Com8x.Comunicacao8x.ResultadoConectar Implements IServidorComunicacao.Conectar
+    Public Function Conectar(ByVal configuracao As String) As Galnelia.Com8x.Comunicacao8x.ResultadoConectar Implements IServidorComunicacao.Conectar
         Dim codigoequipamento As String = configuracao.Split("\")(0)
         Dim equipamentoid As Integer = (From item As sEquipamento In equipamentos Where item.Codigo = codigoequipamento).First.ID
         Return m_gerenciadorHenry(equipamentoid).Conectar(configuracao)
@@ -3105,62 +3105,62 @@ Public Class Online
         End If
     End Sub
 
-    Public Function EnviarDataHora(ByVal equipamentoCodigo As String, ByVal dados As Secullum.Com8x.Comunicacao8x.sDadosDataHora) As Secullum.Com8x.Comunicacao8x.ResultadoComunicacao Implements IServidorComunicacao.EnviarDataHora
+    Public Function EnviarDataHora(ByVal equipamentoCodigo As String, ByVal dados As Galnelia.Com8x.Comunicacao8x.sDadosDataHora) As Galnelia.Com8x.Comunicacao8x.ResultadoComunicacao Implements IServidorComunicacao.EnviarDataHora
         Dim equipamentoId As Integer = (From item As sEquipamento In equipamentos Where item.Codigo = equipamentoCodigo).First.ID
         Return m_gerenciadorHenry(equipamentoId).EnviarDataHora(dados)
     End Function
 
-    Public Function EnviarListaFuncionarios(ByVal equipamentoCodigo As String, ByVal listaEnvio() As Secullum.Com8x.Comunicacao8x.sDadosUsuario, ByRef listaErro As List(Of String)) As Secullum.Com8x.Comunicacao8x.ResultadoComunicacao Implements IServidorComunicacao.EnviarListaFuncionarios
+    Public Function EnviarListaFuncionarios(ByVal equipamentoCodigo As String, ByVal listaEnvio() As Galnelia.Com8x.Comunicacao8x.sDadosUsuario, ByRef listaErro As List(Of String)) As Galnelia.Com8x.Comunicacao8x.ResultadoComunicacao Implements IServidorComunicacao.EnviarListaFuncionarios
         Dim equipamentoId As Integer = (From item As sEquipamento In equipamentos Where item.Codigo = equipamentoCodigo).First.ID
         Return m_gerenciadorHenry(equipamentoId).EnviarListaFuncionarios(listaEnvio, listaErro)
     End Function
 
-    Public Function ReceberStatus(ByVal equipamentoCodigo As String, ByVal consulta As Secullum.Com8x.Comunicacao8x.TipoStatus, ByRef status As String) As Secullum.Com8x.Comunicacao8x.ResultadoComunicacao Implements IServidorComunicacao.ReceberStatus
+    Public Function ReceberStatus(ByVal equipamentoCodigo As String, ByVal consulta As Galnelia.Com8x.Comunicacao8x.TipoStatus, ByRef status As String) As Galnelia.Com8x.Comunicacao8x.ResultadoComunicacao Implements IServidorComunicacao.ReceberStatus
         Dim equipamentoId As Integer = (From item As sEquipamento In equipamentos Where item.Codigo = equipamentoCodigo).First.ID
         Return m_gerenciadorHenry(equipamentoId).ReceberStatus(consulta, status)
     End Function
 
-    Public Function ReceberRegistros(ByVal equipamentoCodigo As String, ByVal QuantReceber As Integer, ByVal valor As Integer, ByVal tipo As Secullum.Com8x.Comunicacao8x.TipoRecebimento, ByVal SomenteRegistrosPonto As Boolean, ByRef Registros As String, ByRef Fim As Boolean) As Secullum.Com8x.Comunicacao8x.ResultadoComunicacao Implements IServidorComunicacao.ReceberRegistros
+    Public Function ReceberRegistros(ByVal equipamentoCodigo As String, ByVal QuantReceber As Integer, ByVal valor As Integer, ByVal tipo As Galnelia.Com8x.Comunicacao8x.TipoRecebimento, ByVal SomenteRegistrosPonto As Boolean, ByRef Registros As String, ByRef Fim As Boolean) As Galnelia.Com8x.Comunicacao8x.ResultadoComunicacao Implements IServidorComunicacao.ReceberRegistros
         Dim equipamentoId As Integer = (From item As sEquipamento In equipamentos Where item.Codigo = equipamentoCodigo).First.ID
         Return m_gerenciadorHenry(equipamentoId).ReceberRegistros(QuantReceber, valor, tipo, SomenteRegistrosPonto, Registros, Fim)
     End Function
 
-    Public Function EnviarEmpregador(ByVal equipamentoCodigo As String, ByRef dados As Secullum.Com8x.Comunicacao8x.sDadosEmpregador) As Secullum.Com8x.Comunicacao8x.ResultadoComunicacao Implements IServidorComunicacao.EnviarEmpregador
+    Public Function EnviarEmpregador(ByVal equipamentoCodigo As String, ByRef dados As Galnelia.Com8x.Comunicacao8x.sDadosEmpregador) As Galnelia.Com8x.Comunicacao8x.ResultadoComunicacao Implements IServidorComunicacao.EnviarEmpregador
         Dim equipamentoId As Integer = (From item As sEquipamento In equipamentos Where item.Codigo = equipamentoCodigo).First.ID
         Return m_gerenciadorHenry(equipamentoId).EnviarEmpregador(dados)
     End Function
 
-    Public Function ReceberListaDigitais(ByVal equipamentoCodigo As String, ByRef lista() As String, Optional ByVal quantidadeDePacotesPorVez As Integer = 0) As Secullum.Com8x.Comunicacao8x.ResultadoComunicacao Implements IServidorComunicacao.ReceberListaDigitais
+    Public Function ReceberListaDigitais(ByVal equipamentoCodigo As String, ByRef lista() As String, Optional ByVal quantidadeDePacotesPorVez As Integer = 0) As Galnelia.Com8x.Comunicacao8x.ResultadoComunicacao Implements IServidorComunicacao.ReceberListaDigitais
         Dim equipamentoId As Integer = (From item As sEquipamento In equipamentos Where item.Codigo = equipamentoCodigo).First.ID
         Return m_gerenciadorHenry(equipamentoId).ReceberListaDigitais(lista, 0)
     End Function
 
-    Public Function EnviaDigitais(ByVal equipamentoCodigo As String, ByVal lista() As String) As Secullum.Com8x.Comunicacao8x.ResultadoComunicacao Implements IServidorComunicacao.EnviaDigitais
+    Public Function EnviaDigitais(ByVal equipamentoCodigo As String, ByVal lista() As String) As Galnelia.Com8x.Comunicacao8x.ResultadoComunicacao Implements IServidorComunicacao.EnviaDigitais
         Dim equipamentoId As Integer = (From item As sEquipamento In equipamentos Where item.Codigo = equipamentoCodigo).First.ID
         Return m_gerenciadorHenry(equipamentoId).EnviarDigitais(lista)
     End Function
 
-    Public Function RecebeDigitais(ByVal equipamentoCodigo As String, ByVal lista() As String) As Secullum.Com8x.Comunicacao8x.ResultadoComunicacao Implements IServidorComunicacao.RecebeDigitais
+    Public Function RecebeDigitais(ByVal equipamentoCodigo As String, ByVal lista() As String) As Galnelia.Com8x.Comunicacao8x.ResultadoComunicacao Implements IServidorComunicacao.RecebeDigitais
         Dim equipamentoId As Integer = (From item As sEquipamento In equipamentos Where item.Codigo = equipamentoCodigo).First.ID
         Return m_gerenciadorHenry(equipamentoId).ReceberDigitais(lista)
     End Function
 
-    Public Function ApagarDigitais(ByVal equipamentoCodigo As String, ByVal ArrayDigitais() As String) As Secullum.Com8x.Comunicacao8x.ResultadoComunicacao Implements IServidorComunicacao.ApagarDigitais
+    Public Function ApagarDigitais(ByVal equipamentoCodigo As String, ByVal ArrayDigitais() As String) As Galnelia.Com8x.Comunicacao8x.ResultadoComunicacao Implements IServidorComunicacao.ApagarDigitais
         Dim equipamentoId As Integer = (From item As sEquipamento In equipamentos Where item.Codigo = equipamentoCodigo).First.ID
         Return m_gerenciadorHenry(equipamentoId).ApagarDigitais(ArrayDigitais)
     End Function
 
-    Public Function ExcluirUsuario(ByVal equipamentoCodigo As String, ByVal usuario As Secullum.Com8x.Comunicacao8x.DadosUsuarioHexa) As Secullum.Com8x.Comunicacao8x.ResultadoComunicacao Implements IServidorComunicacao.ExcluirUsuario
+    Public Function ExcluirUsuario(ByVal equipamentoCodigo As String, ByVal usuario As Galnelia.Com8x.Comunicacao8x.DadosUsuarioHexa) As Galnelia.Com8x.Comunicacao8x.ResultadoComunicacao Implements IServidorComunicacao.ExcluirUsuario
         Dim equipamentoId As Integer = (From item As sEquipamento In equipamentos Where item.Codigo = equipamentoCodigo).First.ID
         Return m_gerenciadorHenry(equipamentoId).ExcluirUsuario(usuario)
     End Function
 
-    Public Function EnviaConfiguracoes(ByVal equipamentoCodigo As String, ByRef dados As Secullum.Com8x.Comunicacao8x.sDadosConfigs) As Secullum.Com8x.Comunicacao8x.ResultadoComunicacao Implements IServidorComunicacao.EnviaConfiguracoes
+    Public Function EnviaConfiguracoes(ByVal equipamentoCodigo As String, ByRef dados As Galnelia.Com8x.Comunicacao8x.sDadosConfigs) As Galnelia.Com8x.Comunicacao8x.ResultadoComunicacao Implements IServidorComunicacao.EnviaConfiguracoes
         Dim equipamentoId As Integer = (From item As sEquipamento In equipamentos Where item.Codigo = equipamentoCodigo).First.ID
         Return m_gerenciadorHenry(equipamentoId).EnviarConfiguracoes(dados)
     End Function
 
-    Public Function RecebeConfiguracoes(ByVal equipamentoCodigo As String, ByRef dados As Secullum.Com8x.Comunicacao8x.sDadosConfigs) As Secullum.Com8x.Comunicacao8x.ResultadoComunicacao Implements IServidorComunicacao.RecebeConfiguracoes
+    Public Function RecebeConfiguracoes(ByVal equipamentoCodigo As String, ByRef dados As Galnelia.Com8x.Comunicacao8x.sDadosConfigs) As Galnelia.Com8x.Comunicacao8x.ResultadoComunicacao Implements IServidorComunicacao.RecebeConfiguracoes
         Dim equipamentoId As Integer = (From item As sEquipamento In equipamentos Where item.Codigo = equipamentoCodigo).First.ID
         Return m_gerenciadorHenry(equipamentoId).ReceberConfiguracoes(dados)
     End Function
@@ -3170,7 +3170,7 @@ Public Class Online
         m_gerenciadorHenry(equipamentoId).CancelarComunicacao()
     End Sub
 
-    Public Function ReceberDataHora(ByVal equipamentoCodigo As String, ByRef dados As Secullum.Com8x.Comunicacao8x.sDadosDataHora) As Secullum.Com8x.Comunicacao8x.ResultadoComunicacao Implements IServidorComunicacao.ReceberDataHora
+    Public Function ReceberDataHora(ByVal equipamentoCodigo As String, ByRef dados As Galnelia.Com8x.Comunicacao8x.sDadosDataHora) As Galnelia.Com8x.Comunicacao8x.ResultadoComunicacao Implements IServidorComunicacao.ReceberDataHora
         Dim equipamentoId As Integer = (From item As sEquipamento In equipamentos Where item.Codigo = equipamentoCodigo).First.ID
         Return m_gerenciadorHenry(equipamentoId).ReceberDataHora(dados)
     End Function

@@ -2,7 +2,7 @@ Imports System.ServiceModel
 Imports System.Text
 Imports System.IO
 Imports System.Threading
-Imports BiometriaSecullum
+Imports Ponto4Online.BiometriaGalnelia
 
 ''' <summary>
 ''' This result is always reported as complete and has no wait handle, so callers must read

@@ -68,7 +68,7 @@ Class TCP
                 Threading.Thread.Sleep(200)
             End While
         Catch ex As Exception
-            GravaLog(ex)
+            Log.GravaLog(ex)
         Finally
             ' Runs on both normal exit and error, so the port is released.
             server.Stop()

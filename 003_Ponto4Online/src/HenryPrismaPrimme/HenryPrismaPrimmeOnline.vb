@@ -571,7 +571,7 @@ Namespace HenryPrismaPrimme
 
 #Region " Sessão "
 
-        Private WithEvents m_comunicacao As Secullum.Com8x.Comunicacao8x
+        Private WithEvents m_comunicacao As Galnelia.Com8x.Comunicacao8x
 
         'dispara os eventos para o Sessão
         Private Shared Sub DispararMensagem(ByVal mensagem As String) Handles m_comunicacao.Mensagem
@@ -597,24 +597,24 @@ Namespace HenryPrismaPrimme
             Callback.Sincronizou()
         End Sub
 
-        Public Function Conectar(ByVal configuracao As String) As Secullum.Com8x.Comunicacao8x.ResultadoConectar
+        Public Function Conectar(ByVal configuracao As String) As Galnelia.Com8x.Comunicacao8x.ResultadoConectar
 
             ' Fields are separated by backslashes. Index 0 is not read, and indexes 1 to 11 must
             ' follow this order.
             Dim configs = configuracao.Split("\")
 
-            m_comunicacao = New Secullum.Com8x.Comunicacao8x With {
+            m_comunicacao = New Galnelia.Com8x.Comunicacao8x With {
                 .IPRemoto = configs(1),
                 .PortaRemota = Convert.ToUInt16(configs(2)),
                 .DesativarICMP = Convert.ToBoolean(Convert.ToByte(configs(3))),
-                .Modelo = CType(Convert.ToByte(configs(4)), Secullum.Com8x.Comunicacao8x.ModeloEquipamento),
+                .Modelo = CType(Convert.ToByte(configs(4)), Galnelia.Com8x.Comunicacao8x.ModeloEquipamento),
                 .Usuario = configs(5),
                 .SenhaUsuario = configs(6),
-                .ModoComunicacaoTcp = CType(Convert.ToByte(configs(7)), Secullum.Com8x.Comunicacao8x.ModoTcp),
+                .ModoComunicacaoTcp = CType(Convert.ToByte(configs(7)), Galnelia.Com8x.Comunicacao8x.ModoTcp),
                 .IpServidor = configs(8),
-                .TipoDeComunicacao = CType(Convert.ToByte(configs(9)), Secullum.Com8x.Comunicacao8x.TipoComunicacao),
+                .TipoDeComunicacao = CType(Convert.ToByte(configs(9)), Galnelia.Com8x.Comunicacao8x.TipoComunicacao),
                 .EhAgendamento = Convert.ToBoolean(Convert.ToByte(configs(10))),
-                .TipoDeBiometria = CType(Convert.ToByte(configs(11)), Secullum.Com8x.Comunicacao8x.TipoBiometria)
+                .TipoDeBiometria = CType(Convert.ToByte(configs(11)), Galnelia.Com8x.Comunicacao8x.TipoBiometria)
             }
             m_comunicacao.CadastroDigitais = New CadastroDigitais
 
@@ -629,51 +629,51 @@ Namespace HenryPrismaPrimme
             m_comunicacao.Desconectar()
         End Sub
 
-        Public Function EnviarDataHora(ByVal dados As Secullum.Com8x.Comunicacao8x.sDadosDataHora) As Secullum.Com8x.Comunicacao8x.ResultadoComunicacao
+        Public Function EnviarDataHora(ByVal dados As Galnelia.Com8x.Comunicacao8x.sDadosDataHora) As Galnelia.Com8x.Comunicacao8x.ResultadoComunicacao
             Return m_comunicacao.EnviaDataEHora(dados)
         End Function
 
-        Public Function EnviarListaFuncionarios(ByVal listaEnvio() As Secullum.Com8x.Comunicacao8x.sDadosUsuario, ByRef listaErro As List(Of String)) As Secullum.Com8x.Comunicacao8x.ResultadoComunicacao
+        Public Function EnviarListaFuncionarios(ByVal listaEnvio() As Galnelia.Com8x.Comunicacao8x.sDadosUsuario, ByRef listaErro As List(Of String)) As Galnelia.Com8x.Comunicacao8x.ResultadoComunicacao
             Return m_comunicacao.EnviaUsuario(listaEnvio, listaErro)
         End Function
 
-        Public Function ReceberStatus(ByVal consulta As Secullum.Com8x.Comunicacao8x.TipoStatus, ByRef status As String) As Secullum.Com8x.Comunicacao8x.ResultadoComunicacao
+        Public Function ReceberStatus(ByVal consulta As Galnelia.Com8x.Comunicacao8x.TipoStatus, ByRef status As String) As Galnelia.Com8x.Comunicacao8x.ResultadoComunicacao
             Return m_comunicacao.RecebeStatus(consulta, status)
         End Function
 
-        Public Function ReceberRegistros(ByVal QuantReceber As Integer, ByVal valor As Integer, ByVal tipo As Secullum.Com8x.Comunicacao8x.TipoRecebimento, ByVal SomenteRegistrosPonto As Boolean, ByRef Registros As String, ByRef Fim As Boolean) As Secullum.Com8x.Comunicacao8x.ResultadoComunicacao
+        Public Function ReceberRegistros(ByVal QuantReceber As Integer, ByVal valor As Integer, ByVal tipo As Galnelia.Com8x.Comunicacao8x.TipoRecebimento, ByVal SomenteRegistrosPonto As Boolean, ByRef Registros As String, ByRef Fim As Boolean) As Galnelia.Com8x.Comunicacao8x.ResultadoComunicacao
             Return m_comunicacao.RecebeRegistros(QuantReceber, valor, tipo, SomenteRegistrosPonto, Registros, Fim)
         End Function
 
-        Public Function EnviarEmpregador(ByRef dados As Secullum.Com8x.Comunicacao8x.sDadosEmpregador) As Secullum.Com8x.Comunicacao8x.ResultadoComunicacao
+        Public Function EnviarEmpregador(ByRef dados As Galnelia.Com8x.Comunicacao8x.sDadosEmpregador) As Galnelia.Com8x.Comunicacao8x.ResultadoComunicacao
             Return m_comunicacao.EnviaEmpregador(dados)
         End Function
 
-        Public Function ReceberListaDigitais(ByRef lista() As String, Optional ByVal quantidadeDePacotesPorVez As Integer = 0) As Secullum.Com8x.Comunicacao8x.ResultadoComunicacao
+        Public Function ReceberListaDigitais(ByRef lista() As String, Optional ByVal quantidadeDePacotesPorVez As Integer = 0) As Galnelia.Com8x.Comunicacao8x.ResultadoComunicacao
             Return m_comunicacao.ReceberListaDigitais(lista, 0)
         End Function
 
-        Public Function EnviarDigitais(ByVal lista() As String) As Secullum.Com8x.Comunicacao8x.ResultadoComunicacao
+        Public Function EnviarDigitais(ByVal lista() As String) As Galnelia.Com8x.Comunicacao8x.ResultadoComunicacao
             Return m_comunicacao.EnviaDigitais(lista)
         End Function
 
-        Public Function ReceberDigitais(ByVal lista() As String) As Secullum.Com8x.Comunicacao8x.ResultadoComunicacao
+        Public Function ReceberDigitais(ByVal lista() As String) As Galnelia.Com8x.Comunicacao8x.ResultadoComunicacao
             Return m_comunicacao.RecebeDigitais(lista)
         End Function
 
-        Public Function ApagarDigitais(ByVal ArrayDigitais() As String) As Secullum.Com8x.Comunicacao8x.ResultadoComunicacao
+        Public Function ApagarDigitais(ByVal ArrayDigitais() As String) As Galnelia.Com8x.Comunicacao8x.ResultadoComunicacao
             Return m_comunicacao.ApagarDigitais(ArrayDigitais)
         End Function
 
-        Public Function ExcluirUsuario(ByVal usuario As Secullum.Com8x.Comunicacao8x.DadosUsuarioHexa) As Secullum.Com8x.Comunicacao8x.ResultadoComunicacao
+        Public Function ExcluirUsuario(ByVal usuario As Galnelia.Com8x.Comunicacao8x.DadosUsuarioHexa) As Galnelia.Com8x.Comunicacao8x.ResultadoComunicacao
             Return m_comunicacao.ExcluirUsuario(usuario)
         End Function
 
-        Public Function EnviarConfiguracoes(ByRef dados As Secullum.Com8x.Comunicacao8x.sDadosConfigs) As Secullum.Com8x.Comunicacao8x.ResultadoComunicacao
+        Public Function EnviarConfiguracoes(ByRef dados As Galnelia.Com8x.Comunicacao8x.sDadosConfigs) As Galnelia.Com8x.Comunicacao8x.ResultadoComunicacao
             Return m_comunicacao.EnviaConfiguracoes(dados)
         End Function
 
-        Public Function ReceberConfiguracoes(ByRef dados As Secullum.Com8x.Comunicacao8x.sDadosConfigs) As Secullum.Com8x.Comunicacao8x.ResultadoComunicacao
+        Public Function ReceberConfiguracoes(ByRef dados As Galnelia.Com8x.Comunicacao8x.sDadosConfigs) As Galnelia.Com8x.Comunicacao8x.ResultadoComunicacao
             Return m_comunicacao.RecebeConfiguracoes(dados)
         End Function
 
@@ -681,7 +681,7 @@ Namespace HenryPrismaPrimme
             m_comunicacao.CancelarComunicacao()
         End Sub
 
-        Public Function ReceberDataHora(ByRef dados As Secullum.Com8x.Comunicacao8x.sDadosDataHora) As Secullum.Com8x.Comunicacao8x.ResultadoComunicacao
+        Public Function ReceberDataHora(ByRef dados As Galnelia.Com8x.Comunicacao8x.sDadosDataHora) As Galnelia.Com8x.Comunicacao8x.ResultadoComunicacao
             Return m_comunicacao.RecebeDataEHora(dados)
         End Function
 
