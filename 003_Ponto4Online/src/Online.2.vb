@@ -1537,7 +1537,7 @@ Public Class Online
                 _ultimoErroKernel = 0
                 retorno.Erro = Not oKernel.EnviaDataHora(equipamentos(index).ThreadIndex, Date.Now)
 
-                If Not ContinuarTentando(equipamentos(index).ThreadIndex) Then
+                If Not ContinuarTentando(index) Then
                     Exit Do
                 End If
 
@@ -1655,7 +1655,7 @@ Public Class Online
                 _ultimoErroKernel = 0
                 retorno.Erro = Not oKernel.EnviaListaAcesso(equipamentos(index).ThreadIndex)
 
-                If Not ContinuarTentando(equipamentos(index).ThreadIndex) Then
+                If Not ContinuarTentando(index) Then
                     Exit Do
                 End If
 
@@ -1681,7 +1681,7 @@ Public Class Online
                     _ultimoErroKernel = 0
                     retorno.Erro = Not oKernel.EnviaPeriodos(equipamentos(index).ThreadIndex)
 
-                    If Not ContinuarTentando(equipamentos(index).ThreadIndex) Then
+                    If Not ContinuarTentando(index) Then
                         Exit Do
                     End If
 
@@ -1707,7 +1707,7 @@ Public Class Online
                         _ultimoErroKernel = 0
                         retorno.Erro = Not oKernel.EnviaHorarios(equipamentos(index).ThreadIndex)
 
-                        If Not ContinuarTentando(equipamentos(index).ThreadIndex) Then
+                        If Not ContinuarTentando(index) Then
                             Exit Do
                         End If
 
@@ -1766,7 +1766,7 @@ Public Class Online
                 _ultimoErroKernel = 0
                 retorno.Erro = Not oKernel.EnviaAcionamentos(equipamentos(index).ThreadIndex)
 
-                If Not ContinuarTentando(equipamentos(index).ThreadIndex) Then
+                If Not ContinuarTentando(index) Then
                     Exit Do
                 End If
 
@@ -1816,7 +1816,7 @@ Public Class Online
                 _ultimoErroKernel = 0
                 retorno.Erro = Not oKernel.EnviaFeriados(equipamentos(index).ThreadIndex)
 
-                If Not ContinuarTentando(equipamentos(index).ThreadIndex) Then
+                If Not ContinuarTentando(index) Then
                     Exit Do
                 End If
 
@@ -1873,7 +1873,7 @@ Public Class Online
                 _ultimoErroKernel = 0
                 retorno.Erro = Not oKernel.EnviaMsgsEspecificas(equipamentos(index).ThreadIndex)
 
-                If Not ContinuarTentando(equipamentos(index).ThreadIndex) Then
+                If Not ContinuarTentando(index) Then
                     Exit Do
                 End If
 
@@ -1924,7 +1924,7 @@ Public Class Online
                 _ultimoErroKernel = 0
                 retorno.Erro = Not oKernel.EnviaFuncoes(equipamentos(index).ThreadIndex)
 
-                If Not ContinuarTentando(equipamentos(index).ThreadIndex) Then
+                If Not ContinuarTentando(index) Then
                     Exit Do
                 End If
 
@@ -2189,7 +2189,7 @@ Public Class Online
                 _ultimoErroKernel = 0
                 retorno.Erro = Not oKernel.Bio_DelTemplateTodas(equipamentos(index).ThreadIndex)
 
-                If Not ContinuarTentando(equipamentos(index).ThreadIndex) Then
+                If Not ContinuarTentando(index) Then
                     Exit Do
                 End If
 
@@ -2232,7 +2232,7 @@ Public Class Online
                     _ultimoErroKernel = 0
                     retorno.Erro = Not oKernel.Bio_DelTemplate(equipamentos(index).ThreadIndex, dr.Item("template_codigo").ToString, True)
 
-                    If Not ContinuarTentando(equipamentos(index).ThreadIndex) Then
+                    If Not ContinuarTentando(index) Then
                         Exit Do
                     End If
 
@@ -2371,7 +2371,7 @@ Public Class Online
                         _ultimoErroKernel = 0
                         DigitalExiste = oKernel.Bio_UsuarioExiste(equipamentos(index).ThreadIndex, dr.Item("template_codigo"))
 
-                        If Not ContinuarTentando(equipamentos(index).ThreadIndex) Then
+                        If Not ContinuarTentando(index) Then
                             Exit Do
                         End If
 
@@ -2494,7 +2494,7 @@ Public Class Online
                 _ultimoErroKernel = 0
                 retorno.Erro = Not oKernel.EnviaDadosEmpregador(equipamentos(index).ThreadIndex, razaoSocial, emp_local, emp_document, emp_cei, tipoEMP)
 
-                If Not ContinuarTentando(equipamentos(index).ThreadIndex) Then
+                If Not ContinuarTentando(index) Then
                     Exit Do
                 End If
 
@@ -2576,13 +2576,13 @@ Public Class Online
                         _ultimoErroKernel = 0
                         retorno.Erro = Not oKernel.EnviaUsuarioEquipamento(equipamentos(index).ThreadIndex, n_identificador, pis, nome, verificar_digital, objOperacao)
 
-                        If Not ContinuarTentando(equipamentos(index).ThreadIndex) Or RetornaUltimoErro(equipamentos(index).ThreadIndex) = 19 Then
+                        If Not ContinuarTentando(index) Or RetornaUltimoErro(index) = 19 Then
                             Exit Do
                         End If
 
                     Loop
 
-                    If RetornaUltimoErro(equipamentos(index).ThreadIndex) = 19 Then
+                    If RetornaUltimoErro(index) = 19 Then
                         retorno.Erro = False
                     End If
 
@@ -2613,7 +2613,7 @@ Public Class Online
                     _ultimoErroKernel = 0
                     retorno.Erro = Not oKernel.RecebeListaUsuarioEquipamento(equipamentos(index).ThreadIndex)
 
-                    If Not ContinuarTentando(equipamentos(index).ThreadIndex) Then
+                    If Not ContinuarTentando(index) Then
                         Exit Do
                     End If
 
@@ -2674,13 +2674,13 @@ Public Class Online
                             _ultimoErroKernel = 0
                             retorno.Erro = Not oKernel.EnviaUsuarioEquipamento(equipamentos(index).ThreadIndex, drOrion6("matriculas").ToString, pisExcluir, "", False, objOper)
 
-                            If Not ContinuarTentando(equipamentos(index).ThreadIndex) Or RetornaUltimoErro(equipamentos(index).ThreadIndex) = 19 Then
+                            If Not ContinuarTentando(index) Or RetornaUltimoErro(index) = 19 Then
                                 Exit Do
                             End If
 
                         Loop
 
-                        If RetornaUltimoErro(equipamentos(index).ThreadIndex) = 19 Then
+                        If RetornaUltimoErro(index) = 19 Then
                             retorno.Erro = False
                         End If
 
@@ -2727,7 +2727,7 @@ Public Class Online
                     _ultimoErroKernel = 0
                     retorno.Erro = Not oKernel.ColetaEventos(equipamentos(index).ThreadIndex, RetornaCaminhoAFD(CodigoEquipamento))
 
-                    If Not ContinuarTentando(equipamentos(index).ThreadIndex) Then
+                    If Not ContinuarTentando(index) Then
                         Exit Do
                     End If
 
@@ -2745,7 +2745,7 @@ Public Class Online
                     retorno.Erro = Not oKernel.ColetaEventosEx(equipamentos(index).ThreadIndex, RetornaCaminhoAFD(CodigoEquipamento), Data, _
                                                                "", "", "", "", Kernel7x.SIdEmpregador.cieCNPJ)
 
-                    If Not ContinuarTentando(equipamentos(index).ThreadIndex) Then
+                    If Not ContinuarTentando(index) Then
                         Exit Do
                     End If
 
