@@ -46,6 +46,18 @@ Public Class HenryGPRSCliente
             cliente.OnFimComunicacao(Resultado, tabela)
         End Sub
 
+        Public Sub Mensagem(ByVal mensagem As String) Implements IComunicacaoCallback.Mensagem
+        End Sub
+
+        Public Sub AcessoOnline(ByVal dadosAcesso As DadosAcessoOnline) Implements IComunicacaoCallback.AcessoOnline
+        End Sub
+
+        Public Sub Sincronizou() Implements IComunicacaoCallback.Sincronizou
+        End Sub
+
+        Public Sub FuncionarioNaoEncontrado(ByVal matricula As String) Implements IComunicacaoCallback.FuncionarioNaoEncontrado
+        End Sub
+
     End Class
 
     Private Function AbrirCanal() As IServidorComunicacao
@@ -63,7 +75,7 @@ Public Class HenryGPRSCliente
 
         _scf = New System.ServiceModel.DuplexChannelFactory(Of IServidorComunicacao)( _
             New ComunicacaoCallback(Me),
-            nb, "net.tcp://" & servidor & ":")
+            nb, "net.tcp://" & servidor)
 
         Return _scf.CreateChannel()
     End Function

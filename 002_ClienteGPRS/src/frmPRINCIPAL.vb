@@ -193,23 +193,23 @@ Public Class frmPRINCIPAL
     Private Sub frmPRINCIPAL_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         Dim thr As Thread = Nothing
         Select Case Operacao
-            Case TipoOperacao.EnviarDataHora
+            Case TipoOperacao.DataHora
                 thr = New Thread(AddressOf EnviarDataHora)
-            Case TipoOperacao.EnviarListaAcesso
+            Case TipoOperacao.ListaAcesso
                 thr = New Thread(AddressOf EnviarListaAcesso)
-            Case TipoOperacao.EnviarSirenes
+            Case TipoOperacao.Sirenes
                 thr = New Thread(AddressOf EnviarSirenes)
-            Case TipoOperacao.EnviarFeriados
+            Case TipoOperacao.Feriados
                 thr = New Thread(AddressOf EnviarFeriados)
-            Case TipoOperacao.EnviarMensagensEspecificas
+            Case TipoOperacao.MensagensEspecificas
                 thr = New Thread(AddressOf EnviarMensagensEspecificas)
-            Case TipoOperacao.EnviarFuncoes
+            Case TipoOperacao.Funcoes
                 thr = New Thread(AddressOf EnviarFuncoes)
             Case TipoOperacao.ReceberRegistros
                 thr = New Thread(AddressOf ReceberRegistros)
             Case TipoOperacao.ListarDigitais
                 thr = New Thread(AddressOf ListarDigitais)
-            Case TipoOperacao.ApagarTodasDigitais
+            Case TipoOperacao.ApagarDigitaisTodas
                 thr = New Thread(AddressOf ApagarDigitaisTodas)
             Case TipoOperacao.ApagarDigitais
                 thr = New Thread(AddressOf ApagarDigitais)
@@ -217,7 +217,7 @@ Public Class frmPRINCIPAL
                 thr = New Thread(AddressOf ReceberDigitais)
             Case TipoOperacao.EnviarDigitais
                 thr = New Thread(AddressOf EnviarDigitais)
-            Case TipoOperacao.EnviarEmpregadorOrion6
+            Case TipoOperacao.EmpregadorOrion6
                 thr = New Thread(AddressOf EnviarEmpregadorOrion6)
             Case TipoOperacao.FuncionariosOrion6
                 thr = New Thread(AddressOf EnviarFuncionariosOrion6)
@@ -383,7 +383,7 @@ Public Class frmPRINCIPAL
                     _sexta = (_registro.Substring(10, 1) = "1")
                     _sabado = (_registro.Substring(11, 1) = "1")
                 End If
-                _sirenes.Rows.Add(_horario, TempoSirene, _domingo, _sabado, _sexta, _quinta, _quarta, _terca, _segunda, _feriado)
+                _sirenes.Rows.Add(_horario, TempoSirene, _domingo, _segunda, _terca, _quarta, _quinta, _sexta, _sabado, _feriado)
             Loop
         End Using
         _cliente.IniciarEnviarSirenes(CodigoEquipamento, _sirenes)
