@@ -565,7 +565,7 @@ Public Class BiometriaGalnelia
         Dim matricula As String = "0"
 
         m_consultas.PrepararSelectComando("select n_identificador from funcionarios where id = @id")
-        m_consultas.InserirParametro("@id", pessoaId, TiposCampos.Inteiro)
+        m_consultas.InserirParametro("@id", pessoaId, TiposCampos.Int)
         Using dt As DataTable = m_consultas.RetornarSelectComando
             If dt.Rows.Count > 0 Then
                 If dt.Rows(0)("n_identificador") IsNot DBNull.Value Then
