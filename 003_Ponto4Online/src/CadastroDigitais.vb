@@ -50,8 +50,8 @@ Public Class CadastroDigitais
 #End Region
     Public Function LocalizarDigital(DigitalID As Integer, ByRef DadosDigital As CadastroDigitais.stDigital) As Boolean
         Try
-            Dim MeuBanco As BancoDeDados = New BancoDeDados
-            Dim Conn As IDBConnection = MeuBanco.RetornaConexao()
+            Dim MeuBanco As Dados = New Dados
+            Dim Conn As IDBConnection = MeuBanco.RetornaConexao(Online.CaminhoAplicacao)
 
             Dim Tabela As DataTable
             Tabela = Conn.RetornaTabela("SELECT * FROM funcionarios_digitais WHERE ID = " & DigitalID, 0)
@@ -94,8 +94,8 @@ Public Class CadastroDigitais
 
     Public Function IncluirDigital(DadosDigital As CadastroDigitais.stDigital) As ResultadoGravacaoDigital
         Try
-            Dim MeuBanco As BancoDeDados = New BancoDeDados
-            Dim Conn As IDBConnection = MeuBanco.RetornaConexao()
+            Dim MeuBanco As Dados = New Dados
+            Dim Conn As IDBConnection = MeuBanco.RetornaConexao(Online.CaminhoAplicacao)
             Dim sb As New System.Text.StringBuilder
 
             sb.Length = 0
@@ -134,8 +134,8 @@ Public Class CadastroDigitais
         Try
             Dim IDRetornar As Integer = 0
 
-            Dim MeuBanco As New BancoDeDados
-            Dim Conn As IDBConnection = MeuBanco.RetornaConexao()
+            Dim MeuBanco As New Dados
+            Dim Conn As IDBConnection = MeuBanco.RetornaConexao(Online.CaminhoAplicacao)
 
             Dim Tabela As DataTable
             Tabela = Conn.RetornaTabela("Select id from funcionarios_digitais order by id desc", 1)
@@ -156,8 +156,8 @@ Public Class CadastroDigitais
     Public Function AlterarDigital(DigitalID As Integer, DadosDigital As CadastroDigitais.stDigital) As ResultadoGravacaoDigital
         Dim Resultado As ResultadoGravacaoDigital
         Try
-            Dim MeuBanco As BancoDeDados = New BancoDeDados
-            Dim Conn As IDBConnection = MeuBanco.RetornaConexao()
+            Dim MeuBanco As Dados = New Dados
+            Dim Conn As IDBConnection = MeuBanco.RetornaConexao(Online.CaminhoAplicacao)
             Dim sBuilder As New StringBuilder
 
             'verifica se o registro existe
@@ -192,8 +192,8 @@ Public Class CadastroDigitais
 
     Public Function ExcluirDigital(DigitalID As Integer) As ResultadoExclusaoDigital
         Try
-            Dim MeuBanco As BancoDeDados = New BancoDeDados
-            Dim Conn As IDBConnection = MeuBanco.RetornaConexao()
+            Dim MeuBanco As Dados = New Dados
+            Dim Conn As IDBConnection = MeuBanco.RetornaConexao(Online.CaminhoAplicacao)
             Dim alteradas As Integer
 
             Conn.Inicia_Delete("funcionarios_digitais")
@@ -213,10 +213,10 @@ Public Class CadastroDigitais
 #Region "Metodos da Interface IDigitais"
 
     Private Sub Galnelia_Com8x_IDigitais8x_ApagaDigital(ByVal matricula As String, ByVal dedo As Byte, ByVal tipoBiometria As Byte) Implements Galnelia.Com8x.IDigitais8x.ApagaDigital
-        Dim meuBanco As BancoDeDados = New BancoDeDados
-        Dim Conn As IDBConnection = meuBanco.RetornaConexao()
+        Dim meuBanco As Dados = New Dados
+        Dim Conn As IDBConnection = meuBanco.RetornaConexao(Online.CaminhoAplicacao)
         Dim Tabela As DataTable
-        Tabela = Conn.RetornaTabela(String.Format("Select id from funcionarios where n_identificador = '{0}'", Replace(modPRINCIPAL.TiraZerosEsquerda(matricula), "'", "''")), 0)
+        Tabela = Conn.RetornaTabela(String.Format("Select id from funcionarios where n_identificador = '{0}'", Replace(TiraZerosEsquerda(matricula), "'", "''")), 0)
         If Tabela.Rows.Count = 0 Then Exit Sub
         Dim funcionarioId As Integer
         funcionarioId = Tabela.Rows(0)("id")
@@ -233,10 +233,10 @@ Public Class CadastroDigitais
     End Sub
 
     Private Function Galnelia_Com8x_IDigitais8x_SalvaDigital(ByVal matricula As String, ByVal dedo As Byte, ByVal template As Byte(), ByVal tipoBiometria As Byte) As Boolean Implements Galnelia.Com8x.IDigitais8x.SalvaDigital
-        Dim Conn As IDBConnection = New BancoDeDados().RetornaConexao()
+        Dim Conn As IDBConnection = New Dados().RetornaConexao(Online.CaminhoAplicacao)
         Dim funcionarioId As Integer = 0
         Dim Tabela As DataTable
-        Tabela = Conn.RetornaTabela(String.Format("select id from funcionarios where n_identificador = '{0}'", Replace(modPRINCIPAL.TiraZerosEsquerda(matricula), "'", "''")), 0)
+        Tabela = Conn.RetornaTabela(String.Format("select id from funcionarios where n_identificador = '{0}'", Replace(TiraZerosEsquerda(matricula), "'", "''")), 0)
         If Tabela.Rows.Count > 0 Then
             funcionarioId = Tabela.Rows(0)("id")
         Else
@@ -253,12 +253,12 @@ Public Class CadastroDigitais
     End Function
 
     Private Function Galnelia_Com8x_IDigitais8x_RetornaDigitaisFuncionario(ByVal matricula As String, ByVal tipoBiometria As Byte) As DataTable Implements Galnelia.Com8x.IDigitais8x.RetornaDigitaisFuncionario
-        Dim meuBanco As BancoDeDados = New BancoDeDados
-        Dim Conn As IDBConnection = meuBanco.RetornaConexao()
+        Dim meuBanco As Dados = New Dados
+        Dim Conn As IDBConnection = meuBanco.RetornaConexao(Online.CaminhoAplicacao)
         Dim Tabela As DataTable
         Dim Biometriasql As Byte = ConverterTipoBiometriaEquipamentoSistema(tipoBiometria)
         Dim funcionarioId As Integer = 0
-        Tabela = Conn.RetornaTabela(String.Format("select id from funcionarios where n_identificador = '{0}'", Replace(modPRINCIPAL.TiraZerosEsquerda(matricula), "'", "''")), 0)
+        Tabela = Conn.RetornaTabela(String.Format("select id from funcionarios where n_identificador = '{0}'", Replace(TiraZerosEsquerda(matricula), "'", "''")), 0)
         If Tabela.Rows.Count > 0 Then
             funcionarioId = Tabela.Rows(0)("id")
         End If
@@ -280,7 +280,7 @@ Public Class CadastroDigitais
 
     Public Function RetornaDadosManutencaoDigitais(tipoBiometria As Byte, departamentosId As List(Of Integer)) As DataTable
         Dim str As New StringBuilder()
-        Dim Conn As IDBConnection = New BancoDeDados().RetornaConexao()
+        Dim Conn As IDBConnection = New Dados().RetornaConexao(Online.CaminhoAplicacao)
         Dim biometriaSql As Byte = ConverterTipoBiometriaEquipamentoSistema(tipoBiometria)
 
         str.Append("select fd.funcionario_id, f.n_identificador, f.nome, fd.dedos ")
@@ -319,5 +319,20 @@ Public Class CadastroDigitais
             Case Else
                 Return 0
         End Select
+    End Function
+
+    ' Copia de modPRINCIPAL.TiraZerosEsquerda (parte 001).
+    Private Function TiraZerosEsquerda(ByVal texto As String) As String
+        Dim res As String = ""
+        If texto IsNot Nothing Then
+            texto = texto.Trim()
+            For i As Integer = 0 To texto.Length - 1
+                If texto.Chars(i) <> "0"c Then
+                    res = texto.Substring(i)
+                    Exit For
+                End If
+            Next
+        End If
+        Return res
     End Function
 End Class

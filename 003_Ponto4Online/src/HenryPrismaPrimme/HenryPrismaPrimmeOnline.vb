@@ -445,15 +445,13 @@ Namespace HenryPrismaPrimme
                 ' frame is treated as a live punch that arrived between send and reply. It is
                 ' passed to ValidarEventoOnline and the loop sends the command again, so the punch
                 ' is not lost.
-                For i As Integer = 0 To comandoEnviar.Length - 1
-                    If (bufferRecebido(3 + i) <> Asc(comandoEnviar(i))) Then
-                        If (Not ValidarEventoOnline(bufferRecebido)) Then
-                            Return False
-                        End If
-                    Else
-                        enviando = False
+                If (ANSI.GetString(bufferRecebido, 3, comandoEnviar.Length) <> comandoEnviar) Then
+                    If (Not ValidarEventoOnline(bufferRecebido)) Then
+                        Return False
                     End If
-                Next
+                Else
+                    enviando = False
+                End If
             Loop
 
             ' Callers receive the payload with the protocol framing removed.
