@@ -154,8 +154,8 @@ Public Class frmPRINCIPAL
                                    ' Blocks; the others keep the marquee from the designer.
                                    If ProgressBarMarquee() = False Then
                                        prbPROGRESSO.Style = ProgressBarStyle.Blocks
-                                       prbPROGRESSO.Value = Atual
                                        prbPROGRESSO.Maximum = Total
+                                       prbPROGRESSO.Value = Atual
                                    End If
                                    lblSTATUS.Text = Mensagem
                                End Sub))

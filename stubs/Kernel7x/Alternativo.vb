@@ -157,6 +157,7 @@ Public Class Alternativo
                         LerTerminal(i, cards(i))
                     Catch ex As Exception
                         cards(i).Eventos.Add("erro;" & ex.Message)
+                        cards(i).Sujo = True
                     End Try
                 End If
             Next
@@ -176,8 +177,12 @@ Public Class Alternativo
             End If
             For Each linha As String In linhas
                 t.Eventos.Add(linha)
-                Acontece(i, t, linha.Split(";"c))
                 t.Sujo = True
+                Try
+                    Acontece(i, t, linha.Split(";"c))
+                Catch ex As Exception
+                    t.Eventos.Add("erro;" & ex.Message)
+                End Try
             Next
             Dim status As Integer = If(t.Conectado And t.Ligado, 0, 1)
             If status <> t.StatusInformado AndAlso Not (t.StatusInformado = -1 AndAlso status = 1) AndAlso Date.Now >= t.ConectadoEm.AddSeconds(1) Then
@@ -197,15 +202,19 @@ Public Class Alternativo
         Return If(c.Length > n, c(n).Trim, "")
     End Function
 
+    Private Shared Function Funcao(ByVal texto As String) As Byte
+        Return If(texto = "", CByte(255), CByte(texto))
+    End Function
+
     Private Sub Acontece(ByVal i As Integer, ByVal t As Terminal7x, ByVal c() As String)
         Dim r As New Registro7x With {.Data = t.Agora, .Cracha = Campo(c, 1), .Saida = Campo(c, 2).ToUpper = "S"}
-        If Campo(c, 3) <> "" Then r.Funcao = CByte(Campo(c, 3))
         Select Case c(0).Trim.ToLower
             Case "numero"
                 t.Numero = CByte(c(1))
             Case "conectado"
                 t.Ligado = Campo(c, 1) <> "0"
             Case "cracha", "dedo"
+                r.Funcao = Funcao(Campo(c, 3))
                 If c(0).Trim.ToLower = "dedo" Then
                     r.Fonte = SFonteEntrada.cfeBiometria
                     r.Cracha = Identifica(t, Terminal7x.DeHexa(Campo(c, 1)))
@@ -228,12 +237,12 @@ Public Class Alternativo
                 r.Data = Date.ParseExact(Campo(c, 1), {"dd/MM/yyyy HH:mm:ss", "dd/MM/yyyy HH:mm"}, Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None)
                 r.Cracha = Campo(c, 2)
                 r.Saida = Campo(c, 3).ToUpper = "S"
-                r.Funcao = If(Campo(c, 4) = "", CByte(255), CByte(Campo(c, 4)))
+                r.Funcao = Funcao(Campo(c, 4))
                 t.Guarda(r)
             Case "digital"
                 t.Digitais.Add(New Digital7x With {.Codigo = Campo(c, 1), .Dedo = CByte(Campo(c, 2)), .Master = Campo(c, 3) = "1", .Dados = Terminal7x.DeHexa(Campo(c, 4))})
             Case "usuario"
-                t.Usuarios.Add(New UsuarioRep7x With {.Pis = Campo(c, 1), .Matriculas = Campo(c, 2), .Nome = Campo(c, 3)})
+                t.Usuarios.Add(New UsuarioRep7x With {.Pis = Campo(c, 1).PadLeft(12, "0"c), .Matriculas = Campo(c, 2), .Nome = Campo(c, 3)})
             Case Else
                 t.Eventos.Add("linha desconhecida")
         End Select
