@@ -9,7 +9,7 @@ Public Module Produto
     Public Function CriarPasta() As String
         Dim pasta As String = IO.Path.Combine(IO.Path.GetTempPath(), "produto-" & Guid.NewGuid().ToString("N").Substring(0, 8)) & IO.Path.DirectorySeparatorChar
         IO.Directory.CreateDirectory(pasta)
-        Using conexao As New SqliteConnection("Data Source=" & pasta & "psec.dat;Version=3;")
+        Using conexao As New SqliteConnection("Data Source=" & pasta & "psec.dat;Version=3;Enlist=N;")
             conexao.Open()
             Using cmd As New SqliteCommand(IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "psec.sql")), conexao)
                 cmd.ExecuteNonQuery()
@@ -21,8 +21,10 @@ Public Module Produto
 
     ''' <summary>Executa SQL no psec.dat da pasta; os valores vão como parâmetros @p0, @p1, ...</summary>
     Public Function Consultar(ByVal pasta As String, ByVal sql As String, ParamArray valores() As Object) As DataTable
-        Using conexao As New SqliteConnection("Data Source=" & pasta & "psec.dat;Version=3;")
-            conexao.Open()
+        Using conexao As New SqliteConnection("Data Source=" & pasta & "psec.dat;Version=3;Enlist=N;")
+            Using New Transactions.TransactionScope(Transactions.TransactionScopeOption.Suppress)
+                conexao.Open()
+            End Using
             Using cmd As New SqliteCommand(sql, conexao)
                 For i As Integer = 0 To valores.Length - 1
                     cmd.Parameters.AddWithValue("@p" & i, valores(i))
@@ -44,8 +46,8 @@ Public Module Produto
     End Function
 
     ''' <summary>Canal WCF para o servidor desta máquina (configs.IPServidor).</summary>
-    Public Function Cliente(ByVal cliente As ClienteWcfOnline) As IServidorComunicacao
-        Return cliente.CriarCanalComunicacaoOnline("127.0.0.1", TimeSpan.FromSeconds(20))
+    Public Function Cliente(ByVal wcf As ClienteWcfOnline) As IServidorComunicacao
+        Return wcf.CriarCanalComunicacaoOnline("127.0.0.1", TimeSpan.FromSeconds(20))
     End Function
 
     ''' <summary>Espera até a condição valer (ou o tempo acabar) e devolve o último valor.</summary>

@@ -20,7 +20,9 @@ Public Class ServidorBasicoTestes
             servidor.Finalizar()
         End Try
         Assert.Equal("False", Consultar(pasta, "select valor from configs where nome = 'RodandoOnline'").Rows(0)(0))
-        Assert.Throws(Of SocketException)(Sub() Call New TcpClient("127.0.0.1", 4951))
+        Assert.Throws(Of SocketException)(Sub()
+                                                Dim fechado As New TcpClient("127.0.0.1", 4951)
+                                            End Sub)
     End Sub
 
 End Class

@@ -64,9 +64,16 @@ Public MustInherit Class ConexaoBase
         Return cmd
     End Function
 
+    ''' <summary>Opens outside any ambient transaction (on Mono, ServiceHost.Open leaves one on its thread).</summary>
+    Private Shared Sub Abrir(ByVal conexao As DbConnection)
+        Using New Transactions.TransactionScope(Transactions.TransactionScopeOption.Suppress)
+            conexao.Open()
+        End Using
+    End Sub
+
     Private Function Consultar(ByVal sql As String, ByVal topRegs As Integer, ByVal parametros As IEnumerable(Of KeyValuePair(Of String, Object))) As DataTable
         Using conexao As DbConnection = CriarConexao()
-            conexao.Open()
+            Abrir(conexao)
             Using cmd As DbCommand = CriarComando(conexao, sql, parametros), adaptador As DbDataAdapter = CriarAdaptador(cmd)
                 Dim tabela As New DataTable("Tabela")
                 If topRegs > 0 Then adaptador.Fill(0, topRegs, tabela) Else adaptador.Fill(tabela)
@@ -153,7 +160,7 @@ Public MustInherit Class ConexaoBase
         Next
         If condicoes.Count > 0 AndAlso _comando <> "INSERT" Then sql &= " WHERE " & String.Join(" AND ", condicoes)
         Using conexao As DbConnection = CriarConexao()
-            conexao.Open()
+            Abrir(conexao)
             Using cmd As DbCommand = CriarComando(conexao, sql, parametros)
                 Iniciar(Nothing, Nothing)
                 Return cmd.ExecuteNonQuery()
@@ -190,7 +197,7 @@ Public Class clsACCESS
     Protected Overrides Function CriarConexao() As DbConnection
         Dim arquivo As String = Regex.Match(StringConexao, "Data Source=([^;]*)", RegexOptions.IgnoreCase).Groups(1).Value
         If Not IO.File.Exists(arquivo) Then Throw New IO.FileNotFoundException("Banco de dados não encontrado", arquivo)
-        Return New SqliteConnection("Data Source=" & arquivo & ";Version=3;")
+        Return New SqliteConnection("Data Source=" & arquivo & ";Version=3;Enlist=N;")
     End Function
 
     Protected Overrides Function CriarAdaptador(ByVal comando As DbCommand) As DbDataAdapter
