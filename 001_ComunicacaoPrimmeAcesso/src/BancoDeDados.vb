@@ -1,4 +1,4 @@
-Imports Secullum.DBA
+Imports Galnelia.DBA
 
 Public Class BancoDeDados
     Private AppPath As String

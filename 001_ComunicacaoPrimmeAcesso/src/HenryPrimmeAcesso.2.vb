@@ -323,7 +323,7 @@ Partial Public Class HenryPrimmeAcesso
     ''' caller.
     ''' </summary>
     Private Function RetornaDigitaisFuncionario(ByVal matricula As String) As DataTable
-        Dim banco As Secullum.DBA.IDBConnection = (New BancoDeDados).RetornaConexao
+        Dim banco As Galnelia.DBA.IDBConnection = (New BancoDeDados).RetornaConexao
         Dim idFunc As Integer = 0
         matricula = TiraZerosEsquerda(matricula)
         ' The number is stripped of leading zeros and its quotes are doubled to fit the SQL
@@ -668,7 +668,7 @@ Partial Public Class HenryPrimmeAcesso
             If ConfigsEquip.Modelo <> TiposModelo.PRIMMESF Then
                 .Append(PC_CONFIG_CRIPTO_EN)
                 .Append("[")
-                .Append(ConfigsEquip.CriptografiaAtivida)
+                .Append(BoolParaProtocolo(ConfigsEquip.CriptografiaAtivida))
                 .Append("]")
             End If
 

@@ -104,8 +104,7 @@ Partial Public Class HenryPrimmeAcesso
         linhas(68) = String.Format("Leitor5={0}", Config.Leitor5.ToString())
         linhas(69) = String.Format("EntradaDigital3={0}", Config.ConfigEntradaDigital3.ToString())
         linhas(70) = String.Format("EntradaDigital4={0}", Config.ConfigEntradaDigital4.ToString())
-        ' Lines are joined with CrLf. The reader splits on Cr only, so each line after the first
-        ' starts with Lf, which sits before the key and leaves the value unaffected.
+        ' Lines are joined with CrLf. The reader also accepts the Lf-only lines SalvaValorConfig writes on Mono.
         Return String.Join(vbCrLf, linhas)
     End Function
 
@@ -119,7 +118,7 @@ Partial Public Class HenryPrimmeAcesso
         End If
         ' Key names are never checked. A value is taken only from its line index, so a reordered
         ' or renamed line lands in the wrong field.
-        Dim linhas As String() = sconfig.Split(ControlChars.Cr)
+        Dim linhas As String() = sconfig.Split({vbCrLf, vbCr, vbLf}, StringSplitOptions.None)
         ' Every field starts at its type's zero value. Modelo, TimeoutOn, DHCP,
         ' CadastroAutomatico, LeitorExterno, Leitor5 and EntradaDigital3/4 get no default below,
         ' so they stay zero unless read from the text.

@@ -1,4 +1,4 @@
-Imports Secullum.DBA
+Imports Galnelia.DBA
 Imports System.Text
 Imports System.IO
 
@@ -475,9 +475,9 @@ FimEnvio:
         End If
 
         dba.Inicia_Insert("funcionarios_digitais")
-        dba.Insere_Campo("funcionario_id", funcID, TiposCampos.Valor_inteiro)
-        dba.Insere_Campo("dedo", dedo, TiposCampos.Valor_inteiro)
-        dba.Insere_Campo("template", template, TiposCampos.Valor_blob)
+        dba.Insere_Campo("funcionario_id", funcID, TiposCampos.Int)
+        dba.Insere_Campo("dedo", dedo, TiposCampos.Int)
+        dba.Insere_Campo("template", template, TiposCampos.Blob)
         dba.Atualiza()
 
         Return True
@@ -495,8 +495,8 @@ FimEnvio:
         If dt.Rows.Count > 0 Then
             funcID = CInt(dt.Rows(0)("id"))
             dba.Inicia_Delete("funcionarios_digitais")
-            dba.Insere_Where("funcionario_id", funcID, TiposCampos.Valor_inteiro, "=")
-            dba.Insere_Where("dedo", dedo, TiposCampos.Valor_inteiro, "=")
+            dba.Insere_Where("funcionario_id", funcID, TiposCampos.Int, "=")
+            dba.Insere_Where("dedo", dedo, TiposCampos.Int, "=")
             dba.Atualiza()
         End If
     End Sub

@@ -29,10 +29,14 @@ Partial Public Class HenryPrimmeAcesso
                 Return Traducao.TraduzPalavra("Falha ao receber dados", False, False)
             Case ResultadosComunicacao.HouveErroComunicacao
                 Return Traducao.TraduzPalavra("Houve um erro na comunicação com o equipamento", False, False)
-            Case ResultadosComunicacao.HouveErroDecodificar
+            Case ResultadosComunicacao.HouveErroDecodificar, ResultadosComunicacao.SensorLen
                 Return Traducao.TraduzPalavra("Falha na decodificação dos dados recebidos", False, False)
-            Case ResultadosComunicacao.NaoConectado
+            Case ResultadosComunicacao.NaoConectado, ResultadosComunicacao.ErroConexao
                 Return Traducao.TraduzPalavra("Não foi possível conectar com o equipamento", False, False)
+            Case ResultadosComunicacao.TamanhoBufferExcedido
+                Return Traducao.TraduzPalavra("Tamanho do buffer excedido", False, False)
+            Case ResultadosComunicacao.ErroInesperado
+                Return Traducao.TraduzPalavra("Houve um erro inesperado", False, False)
             Case ResultadosComunicacao.NumeroMaximoDeEnvioDeUsuarios
                 Return Traducao.TraduzPalavra("Limite de cadastro de usuários atingido", False, False)
             Case ResultadosComunicacao.RespostaNaComunicacaoInvalida
@@ -77,7 +81,7 @@ Partial Public Class HenryPrimmeAcesso
         End If
 
         Select Case status
-            Case TiposStatus.DataHoraEquipamento
+            Case TiposStatus.QtdeDigitais
                 cmd = "D"
             Case TiposStatus.QtdeUsuarios
                 cmd = "U"

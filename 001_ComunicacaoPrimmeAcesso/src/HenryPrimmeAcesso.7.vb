@@ -1,5 +1,5 @@
 Imports System.Drawing.Imaging
-Imports Secullum.DBA
+Imports Galnelia.DBA
 Imports System.Security.Cryptography
 Imports System.IO
 Imports System.IO.Ports

@@ -631,6 +631,10 @@ Partial Public Class HenryPrimmeAcesso
         HouveErroDecodificar
         NumeroMaximoDeEnvioDeUsuarios
         UsuarioNaoEncontrandoNoEquipamento
+        SensorLen
+        TamanhoBufferExcedido
+        ErroConexao
+        ErroInesperado
     End Enum
 
     Public Structure TemplateScanner
@@ -692,6 +696,7 @@ Partial Public Class HenryPrimmeAcesso
         Inclusao
         Alteracao
         Exclusao
+        Nenhuma
     End Enum
 
     Public Enum TiposComunicacao As Byte
@@ -735,6 +740,7 @@ Partial Public Class HenryPrimmeAcesso
         ARGOS
         PRISMA2
         PRIMMESF
+        PRIMMELITE
     End Enum
 
 End Class

@@ -1,7 +1,7 @@
 Imports System.Net.Sockets
-Imports Secullum.DBA
+Imports Galnelia.DBA
 
-Partial Public Class GarvedexPrimmeAcesso
+Partial Public Class HenryPrimmeAcesso
 
     ''' <summary>
     ''' Explicit Byte values keep each stored or transmitted code fixed even if the members are
@@ -252,6 +252,8 @@ Partial Public Class GarvedexPrimmeAcesso
         Public Referencias As String
         Public Cartao As sCartao
         Public Pis As String
+        Public Cracha As String
+        Public Notificacao As String
 
     End Structure
 

@@ -1,4 +1,4 @@
-Imports Secullum.DBA
+Imports Galnelia.DBA
 
 ''' <summary>
 ''' Reads and writes rows of funcionarios_digitais, one per stored finger. Each call opens its own
@@ -115,10 +115,10 @@ Public Class PrimeAcessoDigitais
                 If DadosDigital.FuncionarioID Then .Insere_Campo("funcionario_id", DadosDigital.FuncionarioID, TiposCampos.Int)
                 ' template_codigo is written as null on both insert and update. Only the binary
                 ' template holds the fingerprint.
-                .Insere_Campo("template_codigo", DBNull.Value, TiposCampos.String)
-                .Insere_Campo("template", DadosDigital.Template, TiposCampos.varbinary)
+                .Insere_Campo("template_codigo", DBNull.Value, TiposCampos.Texto)
+                .Insere_Campo("template", DadosDigital.Template, TiposCampos.Blob)
                 .Insere_Campo("dedo", CByte(DadosDigital.Dedo), TiposCampos.Int)
-                .Insere_Campo("master", DadosDigital.Master, TiposCampos.Bit)
+                .Insere_Campo("master", DadosDigital.Master, TiposCampos.Boolean)
                 .Atualiza()
 
                 DadosDigital.ID = RetornaID()
@@ -185,10 +185,10 @@ Public Class PrimeAcessoDigitais
                 Else
                     .Insere_Campo("funcionario_id", DadosDigital.FuncionarioID, TiposCampos.Int)
                 End If
-                .Insere_Campo("template_codigo", DBNull.Value, TiposCampos.String)
-                .Insere_Campo("template", DadosDigital.Template, TiposCampos.varbinary)
+                .Insere_Campo("template_codigo", DBNull.Value, TiposCampos.Texto)
+                .Insere_Campo("template", DadosDigital.Template, TiposCampos.Blob)
                 .Insere_Campo("dedo", CByte(DadosDigital.Dedo), TiposCampos.Int)
-                .Insere_Campo("master", DadosDigital.Master, TiposCampos.Bit)
+                .Insere_Campo("master", DadosDigital.Master, TiposCampos.Boolean)
                 .Insere_Where("id", DigitalID, TiposCampos.Int, "=")
                 .Atualiza()
 

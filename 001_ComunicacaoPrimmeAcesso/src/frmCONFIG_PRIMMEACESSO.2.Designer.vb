@@ -1,22 +1,22 @@
 Partial Class frmCONFIG_PRIMMEACESSO
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents cboTIPO_LEITORA1 As Secullum.ControlsNet.secCOMBOBOX
+    Friend WithEvents cboTIPO_LEITORA1 As Galnelia.ControlsNet.secCOMBOBOX
     Friend WithEvents lblLEITORA1 As System.Windows.Forms.Label
     Friend WithEvents Label25 As System.Windows.Forms.Label
     Friend WithEvents Label29 As System.Windows.Forms.Label
     Friend WithEvents Calendario As System.Windows.Forms.MonthCalendar
-    Friend WithEvents pnlCOMUNICANDO As Secullum.ControlsNet.secPANEL
+    Friend WithEvents pnlCOMUNICANDO As Galnelia.ControlsNet.secPANEL
     Friend WithEvents prbCOMUNICANDO As System.Windows.Forms.ProgressBar
     Friend WithEvents Label37 As System.Windows.Forms.Label
-    Friend WithEvents cboMODULO_BIOMETRICO As Secullum.ControlsNet.secCOMBOBOX
+    Friend WithEvents cboMODULO_BIOMETRICO As Galnelia.ControlsNet.secCOMBOBOX
     Friend WithEvents Label38 As System.Windows.Forms.Label
-    Friend WithEvents pnlAVISO_PRIMEIRA_VEZ As Secullum.ControlsNet.secPANEL
-    Friend WithEvents SecPANEL1 As Secullum.ControlsNet.secPANEL
+    Friend WithEvents pnlAVISO_PRIMEIRA_VEZ As Galnelia.ControlsNet.secPANEL
+    Friend WithEvents SecPANEL1 As Galnelia.ControlsNet.secPANEL
     Friend WithEvents Label40 As System.Windows.Forms.Label
     Friend WithEvents Label39 As System.Windows.Forms.Label
     Friend WithEvents PictureBox2 As System.Windows.Forms.PictureBox
-    Friend WithEvents btnFECHAR_AVISO_PRIMEIRA_VEZ As Secullum.ControlsNet.secBOTAO
+    Friend WithEvents btnFECHAR_AVISO_PRIMEIRA_VEZ As Galnelia.ControlsNet.secBOTAO
     Friend WithEvents chkARMAZENAMENTO_CICLICO As System.Windows.Forms.CheckBox
     Friend WithEvents tabACESSO As System.Windows.Forms.TabPage
     Friend WithEvents chkHABILITAR_PASS As System.Windows.Forms.CheckBox
@@ -29,26 +29,26 @@ Partial Class frmCONFIG_PRIMMEACESSO
     Friend WithEvents nudTIMEOUT_ONLINE As System.Windows.Forms.NumericUpDown
     Friend WithEvents Label42 As System.Windows.Forms.Label
     Friend WithEvents chkREPORTA_OFFLINE As System.Windows.Forms.CheckBox
-    Friend WithEvents cboTIPO_GRAVACAO As Secullum.ControlsNet.secCOMBOBOX
+    Friend WithEvents cboTIPO_GRAVACAO As Galnelia.ControlsNet.secCOMBOBOX
     Friend WithEvents Label41 As System.Windows.Forms.Label
     Friend WithEvents Label34 As System.Windows.Forms.Label
-    Friend WithEvents cboMODO As Secullum.ControlsNet.secCOMBOBOX
+    Friend WithEvents cboMODO As Galnelia.ControlsNet.secCOMBOBOX
     Friend WithEvents lblMODO As System.Windows.Forms.Label
     Friend WithEvents Label46 As System.Windows.Forms.Label
-    Friend WithEvents txtCHAVE_CRIPTOGRAFIA As Secullum.ControlsNet.secTEXT
+    Friend WithEvents txtCHAVE_CRIPTOGRAFIA As Galnelia.ControlsNet.secTEXT
     Friend WithEvents chkCRIPTOGRAFIA As System.Windows.Forms.CheckBox
-    Friend WithEvents cboSENTIDO_BIOMETRICO As Secullum.ControlsNet.secCOMBOBOX
-    Friend WithEvents cboSENTIDO2 As Secullum.ControlsNet.secCOMBOBOX
-    Friend WithEvents cboTIPO_LEITORA2 As Secullum.ControlsNet.secCOMBOBOX
+    Friend WithEvents cboSENTIDO_BIOMETRICO As Galnelia.ControlsNet.secCOMBOBOX
+    Friend WithEvents cboSENTIDO2 As Galnelia.ControlsNet.secCOMBOBOX
+    Friend WithEvents cboTIPO_LEITORA2 As Galnelia.ControlsNet.secCOMBOBOX
     Friend WithEvents Label47 As System.Windows.Forms.Label
-    Friend WithEvents cboSENTIDO1 As Secullum.ControlsNet.secCOMBOBOX
+    Friend WithEvents cboSENTIDO1 As Galnelia.ControlsNet.secCOMBOBOX
     Friend WithEvents tbcRELE As System.Windows.Forms.TabControl
     Friend WithEvents tbpRELE1 As System.Windows.Forms.TabPage
     Friend WithEvents Label52 As System.Windows.Forms.Label
     Friend WithEvents nudTEMPOR1 As System.Windows.Forms.NumericUpDown
-    Friend WithEvents cboRELE1 As Secullum.ControlsNet.secCOMBOBOX
+    Friend WithEvents cboRELE1 As Galnelia.ControlsNet.secCOMBOBOX
     Friend WithEvents tbpRELE2 As System.Windows.Forms.TabPage
     Friend WithEvents Label53 As System.Windows.Forms.Label
     Friend WithEvents nudTEMPOR2 As System.Windows.Forms.NumericUpDown
-    Friend WithEvents cboRELE2 As Secullum.ControlsNet.secCOMBOBOX
+    Friend WithEvents cboRELE2 As Galnelia.ControlsNet.secCOMBOBOX
 End Class

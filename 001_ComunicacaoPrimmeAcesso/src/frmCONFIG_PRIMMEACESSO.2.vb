@@ -17,7 +17,7 @@ Partial Public Class frmCONFIG_PRIMMEACESSO
             {HenryPrimmeAcesso.TiposModelo.Primme2, "Primme 2"},
             {HenryPrimmeAcesso.TiposModelo.Argos, "Argos"},
             {HenryPrimmeAcesso.TiposModelo.Prisma2, "Prisma 2"},
-            {HenryPrimmeAcesso.TiposModelo.PrismeSF, "Primme SF"}
+            {HenryPrimmeAcesso.TiposModelo.PRIMMESF, "Primme SF"}
         }
 
     Public Sub New()

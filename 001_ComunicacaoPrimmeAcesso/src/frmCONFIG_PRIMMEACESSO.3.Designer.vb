@@ -4,15 +4,15 @@ Partial Class frmCONFIG_PRIMMEACESSO
     Friend WithEvents tbpRELE3 As System.Windows.Forms.TabPage
     Friend WithEvents Label54 As System.Windows.Forms.Label
     Friend WithEvents nudTEMPOR3 As System.Windows.Forms.NumericUpDown
-    Friend WithEvents cboRELE3 As Secullum.ControlsNet.secCOMBOBOX
+    Friend WithEvents cboRELE3 As Galnelia.ControlsNet.secCOMBOBOX
     Friend WithEvents chkCONTROLAR_VALIDADE As System.Windows.Forms.CheckBox
     Friend WithEvents chkCONTROLAR_HORARIOS As System.Windows.Forms.CheckBox
     Friend WithEvents chkMASTER As System.Windows.Forms.CheckBox
-    Friend WithEvents cboGERENCIAMENTO_ACESSO As Secullum.ControlsNet.secCOMBOBOX
+    Friend WithEvents cboGERENCIAMENTO_ACESSO As Galnelia.ControlsNet.secCOMBOBOX
     Friend WithEvents Label3 As System.Windows.Forms.Label
     Friend WithEvents Label2 As System.Windows.Forms.Label
-    Friend WithEvents cboSENTIDO_TECLADO As Secullum.ControlsNet.secCOMBOBOX
-    Friend WithEvents cboTIPO_TECLADO As Secullum.ControlsNet.secCOMBOBOX
+    Friend WithEvents cboSENTIDO_TECLADO As Galnelia.ControlsNet.secCOMBOBOX
+    Friend WithEvents cboTIPO_TECLADO As Galnelia.ControlsNet.secCOMBOBOX
     Friend WithEvents lblTECLADO As System.Windows.Forms.Label
     Friend WithEvents chkCADASTRO_AUTOMATICO As System.Windows.Forms.CheckBox
     Friend WithEvents Label30 As System.Windows.Forms.Label
@@ -24,33 +24,33 @@ Partial Class frmCONFIG_PRIMMEACESSO
     Friend WithEvents chkBEEP_TECLADO As System.Windows.Forms.CheckBox
     Friend WithEvents Label31 As System.Windows.Forms.Label
     Friend WithEvents Label12 As System.Windows.Forms.Label
-    Friend WithEvents txtSENHA As Secullum.ControlsNet.secTEXT
+    Friend WithEvents txtSENHA As Galnelia.ControlsNet.secTEXT
     Friend WithEvents chkDHCP As System.Windows.Forms.CheckBox
     Friend WithEvents chkMENU As System.Windows.Forms.CheckBox
     Friend WithEvents Label48 As System.Windows.Forms.Label
     Friend WithEvents Label36 As System.Windows.Forms.Label
     Friend WithEvents Label33 As System.Windows.Forms.Label
-    Friend WithEvents cboTAMPER As Secullum.ControlsNet.secCOMBOBOX
+    Friend WithEvents cboTAMPER As Galnelia.ControlsNet.secCOMBOBOX
     Friend WithEvents Label50 As System.Windows.Forms.Label
     Friend WithEvents Label49 As System.Windows.Forms.Label
-    Friend WithEvents btnCANCELAR_OP As Secullum.ControlsNet.secBOTAO
+    Friend WithEvents btnCANCELAR_OP As Galnelia.ControlsNet.secBOTAO
     Friend WithEvents tabSTATUS As System.Windows.Forms.TabPage
     Friend WithEvents tabMENSAGENS As System.Windows.Forms.TabPage
-    Friend WithEvents btnRECEBER_STATUS As Secullum.ControlsNet.secBOTAO
+    Friend WithEvents btnRECEBER_STATUS As Galnelia.ControlsNet.secBOTAO
     Friend WithEvents dgvGRADE As System.Windows.Forms.DataGridView
-    Friend WithEvents btnMSG_ENVIAR As Secullum.ControlsNet.secBOTAO
-    Friend WithEvents btnMSG_RECEBER As Secullum.ControlsNet.secBOTAO
+    Friend WithEvents btnMSG_ENVIAR As Galnelia.ControlsNet.secBOTAO
+    Friend WithEvents btnMSG_RECEBER As Galnelia.ControlsNet.secBOTAO
     Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
     Friend WithEvents tbpENTRADA As System.Windows.Forms.TabPage
-    Friend WithEvents txtMEN_ENT_L2 As Secullum.ControlsNet.secTEXT
-    Friend WithEvents txtMEN_ENT_L1 As Secullum.ControlsNet.secTEXT
-    Friend WithEvents cboMEN_ENT_L2 As Secullum.ControlsNet.secCOMBOBOX
+    Friend WithEvents txtMEN_ENT_L2 As Galnelia.ControlsNet.secTEXT
+    Friend WithEvents txtMEN_ENT_L1 As Galnelia.ControlsNet.secTEXT
+    Friend WithEvents cboMEN_ENT_L2 As Galnelia.ControlsNet.secCOMBOBOX
     Friend WithEvents Label51 As System.Windows.Forms.Label
-    Friend WithEvents cboMEN_ENT_L1 As Secullum.ControlsNet.secCOMBOBOX
+    Friend WithEvents cboMEN_ENT_L1 As Galnelia.ControlsNet.secCOMBOBOX
     Friend WithEvents Label55 As System.Windows.Forms.Label
     Friend WithEvents PictureBox17 As System.Windows.Forms.PictureBox
     Friend WithEvents tbpSAIDA As System.Windows.Forms.TabPage
-    Friend WithEvents txtMEN_SAI_L2 As Secullum.ControlsNet.secTEXT
-    Friend WithEvents txtMEN_SAI_L1 As Secullum.ControlsNet.secTEXT
-    Friend WithEvents cboMEN_SAI_L2 As Secullum.ControlsNet.secCOMBOBOX
+    Friend WithEvents txtMEN_SAI_L2 As Galnelia.ControlsNet.secTEXT
+    Friend WithEvents txtMEN_SAI_L1 As Galnelia.ControlsNet.secTEXT
+    Friend WithEvents cboMEN_SAI_L2 As Galnelia.ControlsNet.secCOMBOBOX
 End Class

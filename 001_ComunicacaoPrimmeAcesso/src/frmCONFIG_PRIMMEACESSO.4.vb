@@ -1,5 +1,5 @@
-Imports Secullum.ControlsNet
-Imports Secullum.Traducao
+Imports Galnelia.ControlsNet
+Imports Galnelia.Traducao
 
 Partial Public Class frmCONFIG_PRIMMEACESSO
     Inherits System.Windows.Forms.Form

@@ -371,7 +371,7 @@ Partial Public Class frmCONFIG_PRIMMEACESSO
 
     ''' <summary>
     ''' This returns the directions allowed for the keyboard, which is the full set without AMBOS
-    ''' and CONFORME_LISTA_EMPREGADOS.
+    ''' and Automatico (direction taken from the employee list).
     ''' </summary>
     Private Function BuscarTiposDirecaoTeclado(tiposDirecao As Dictionary(Of HenryPrimmeAcesso.TiposDirecoes, String)) As Dictionary(Of HenryPrimmeAcesso.TiposDirecoes, String)
         ' This works on a copy, so the removals do not shrink the dictionary the other direction
@@ -381,7 +381,7 @@ Partial Public Class frmCONFIG_PRIMMEACESSO
         ' Quando o modelo é PrimmeAcesso, o painel local não funciona. Logo, não poderá ter direção "Ambos".
         ' O mesmo ocorre para a leitora externa.
         dicionarioTemp.Remove(HenryPrimmeAcesso.TiposDirecoes.AMBOS)
-        dicionarioTemp.Remove(HenryPrimmeAcesso.TiposDirecoes.CONFORME_LISTA_EMPREGADOS)
+        dicionarioTemp.Remove(HenryPrimmeAcesso.TiposDirecoes.Automatico)
 
         Return dicionarioTemp
     End Function

@@ -1,5 +1,5 @@
 Imports Galnelia.Comunicacao
-Imports CLASSES.HenryPrimmeAcesso
+Imports ComunicacaoPrimmeAcesso.HenryPrimmeAcesso
 Imports CLASSES.WebService
 Imports CLASSES.Utilitarios
 

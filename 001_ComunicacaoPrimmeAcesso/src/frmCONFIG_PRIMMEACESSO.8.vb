@@ -1,5 +1,5 @@
 Imports System.IO
-Imports HenryPrimmeAcesso
+Imports ComunicacaoPrimmeAcesso.HenryPrimmeAcesso
 Imports ComunicacaoPrimmeAcesso.modPRINCIPAL
 Imports Galnelia.ControlsNet
 
@@ -43,7 +43,7 @@ Partial Public Class frmCONFIG_PRIMMEACESSO
 
             ' Reader 1 accepts only no reader or barcode. Readers 2, 5 and the external reader
             ' also accept Wiegand, AbatrackII and Mifare.
-            If leit <> ConfiguracoesLeitores.SemLeitora AndAlso leit <> ConfiguracoesLeitores.CodigoDeBarras Then
+            If leit <> ConfiguracoesLeitores.Nenhum AndAlso leit <> ConfiguracoesLeitores.CodigoDeBarras Then
 
                 MsgBox(Traducao.TraduzPalavra("Leitora") & " 1 " & Traducao.TraduzPalavra("não suporta este tipo de leitora"), MsgBoxStyle.Exclamation)
 
@@ -57,7 +57,7 @@ Partial Public Class frmCONFIG_PRIMMEACESSO
 
             leit = DirectCast(cboTIPO_LEITORA2.SelectedValue, ConfiguracoesLeitores)
 
-            If leit <> ConfiguracoesLeitores.SemLeitora AndAlso leit <> ConfiguracoesLeitores.CodigoDeBarras AndAlso leit <> ConfiguracoesLeitores.Wiegand AndAlso leit <> ConfiguracoesLeitores.AbatrackII AndAlso leit <> ConfiguracoesLeitores.Mifare Then
+            If leit <> ConfiguracoesLeitores.Nenhum AndAlso leit <> ConfiguracoesLeitores.CodigoDeBarras AndAlso leit <> ConfiguracoesLeitores.Wiegand AndAlso leit <> ConfiguracoesLeitores.AbatrackII AndAlso leit <> ConfiguracoesLeitores.Mifare Then
 
                 MsgBox(Traducao.TraduzPalavra("Leitora") & " 2 " & Traducao.TraduzPalavra("não suporta este tipo de leitora"), MsgBoxStyle.Exclamation)
 
@@ -71,7 +71,7 @@ Partial Public Class frmCONFIG_PRIMMEACESSO
 
             leit = DirectCast(cboLEITOR_EXTERNO.SelectedValue, ConfiguracoesLeitores)
 
-            If leit <> ConfiguracoesLeitores.SemLeitora AndAlso leit <> ConfiguracoesLeitores.CodigoDeBarras AndAlso leit <> ConfiguracoesLeitores.Wiegand AndAlso leit <> ConfiguracoesLeitores.AbatrackII AndAlso leit <> ConfiguracoesLeitores.Mifare Then
+            If leit <> ConfiguracoesLeitores.Nenhum AndAlso leit <> ConfiguracoesLeitores.CodigoDeBarras AndAlso leit <> ConfiguracoesLeitores.Wiegand AndAlso leit <> ConfiguracoesLeitores.AbatrackII AndAlso leit <> ConfiguracoesLeitores.Mifare Then
 
                 MsgBox(lblLEITORA_4.Text & " " & Traducao.TraduzPalavra("não suporta este tipo de leitora"), MsgBoxStyle.Exclamation)
 
@@ -85,7 +85,7 @@ Partial Public Class frmCONFIG_PRIMMEACESSO
 
             leit = DirectCast(cboTIPO_LEITORA5.SelectedValue, ConfiguracoesLeitores)
 
-            If leit <> ConfiguracoesLeitores.SemLeitora AndAlso leit <> ConfiguracoesLeitores.CodigoDeBarras AndAlso leit <> ConfiguracoesLeitores.Wiegand AndAlso leit <> ConfiguracoesLeitores.AbatrackII AndAlso leit <> ConfiguracoesLeitores.Mifare Then
+            If leit <> ConfiguracoesLeitores.Nenhum AndAlso leit <> ConfiguracoesLeitores.CodigoDeBarras AndAlso leit <> ConfiguracoesLeitores.Wiegand AndAlso leit <> ConfiguracoesLeitores.AbatrackII AndAlso leit <> ConfiguracoesLeitores.Mifare Then
 
                 MsgBox(Traducao.TraduzPalavra("Leitora") & " 5 " & Traducao.TraduzPalavra("não suporta este tipo de leitora"), MsgBoxStyle.Exclamation)
 

@@ -18,20 +18,20 @@ Partial Public Class frmCONFIG_PRIMMEACESSO
     ''' </summary>
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
-    Friend WithEvents btnCANCELAR As Secullum.ControlsNet.secBOTAO
-    Friend WithEvents btnCONCLUIR As Secullum.ControlsNet.secBOTAO
+    Friend WithEvents btnCANCELAR As Galnelia.ControlsNet.secBOTAO
+    Friend WithEvents btnCONCLUIR As Galnelia.ControlsNet.secBOTAO
     Friend WithEvents tcCONFIGS As System.Windows.Forms.TabControl
     Friend WithEvents tabCOMUNICACAO As System.Windows.Forms.TabPage
-    Friend WithEvents txtDNS As Secullum.ControlsNet.secTEXT
-    Friend WithEvents txtGATEWAY As Secullum.ControlsNet.secTEXT
-    Friend WithEvents txtMASCARA As Secullum.ControlsNet.secTEXT
+    Friend WithEvents txtDNS As Galnelia.ControlsNet.secTEXT
+    Friend WithEvents txtGATEWAY As Galnelia.ControlsNet.secTEXT
+    Friend WithEvents txtMASCARA As Galnelia.ControlsNet.secTEXT
     Friend WithEvents Label6 As System.Windows.Forms.Label
     Friend WithEvents Label5 As System.Windows.Forms.Label
     Friend WithEvents Label4 As System.Windows.Forms.Label
     Friend WithEvents Label7 As System.Windows.Forms.Label
-    Friend WithEvents txtPORTA As Secullum.ControlsNet.secTEXT
-    Friend WithEvents btnENVIAR As Secullum.ControlsNet.secFLATBOTAO
-    Friend WithEvents btnRECEBER As Secullum.ControlsNet.secFLATBOTAO
+    Friend WithEvents txtPORTA As Galnelia.ControlsNet.secTEXT
+    Friend WithEvents btnENVIAR As Galnelia.ControlsNet.secFLATBOTAO
+    Friend WithEvents btnRECEBER As Galnelia.ControlsNet.secFLATBOTAO
     Friend WithEvents tabGERAL As System.Windows.Forms.TabPage
     ''' <summary>
     ''' A NumericUpDown holds a Decimal clamped to its Minimum..Maximum range. Setting Value outside
@@ -42,17 +42,17 @@ Partial Public Class frmCONFIG_PRIMMEACESSO
     Friend WithEvents nudVOLUME As System.Windows.Forms.NumericUpDown
     Friend WithEvents Label10 As System.Windows.Forms.Label
     Friend WithEvents Label11 As System.Windows.Forms.Label
-    Friend WithEvents txtMSG_DISPLAY As Secullum.ControlsNet.secTEXT
+    Friend WithEvents txtMSG_DISPLAY As Galnelia.ControlsNet.secTEXT
     Friend WithEvents chkGER_INTELIGENTE As System.Windows.Forms.CheckBox
-    Friend WithEvents cboLAYOUT_TECLADO As Secullum.ControlsNet.secCOMBOBOX
+    Friend WithEvents cboLAYOUT_TECLADO As Galnelia.ControlsNet.secCOMBOBOX
     Friend WithEvents Label13 As System.Windows.Forms.Label
     Friend WithEvents Label9 As System.Windows.Forms.Label
-    Friend WithEvents txtVERSAO_FIRMWARE As Secullum.ControlsNet.secTEXT
+    Friend WithEvents txtVERSAO_FIRMWARE As Galnelia.ControlsNet.secTEXT
     Friend WithEvents Label15 As System.Windows.Forms.Label
-    Friend WithEvents txtMAC As Secullum.ControlsNet.secTEXT
+    Friend WithEvents txtMAC As Galnelia.ControlsNet.secTEXT
     Friend WithEvents chkCONEXAO_SEGURA As System.Windows.Forms.CheckBox
     Friend WithEvents Label17 As System.Windows.Forms.Label
-    Friend WithEvents txtIP_CONEXAO_SEGURA As Secullum.ControlsNet.secTEXT
+    Friend WithEvents txtIP_CONEXAO_SEGURA As Galnelia.ControlsNet.secTEXT
     Friend WithEvents tabBIOMETRIA As System.Windows.Forms.TabPage
     ''' <summary>
     ''' Setting a TrackBar's Value outside Minimum..Maximum throws ArgumentOutOfRangeException. This
@@ -72,7 +72,7 @@ Partial Public Class frmCONFIG_PRIMMEACESSO
     Friend WithEvents trkBIO_SEGURANCA As System.Windows.Forms.TrackBar
     Friend WithEvents chkBIO_1N As System.Windows.Forms.CheckBox
     Friend WithEvents chkBIO_AUTO_ON As System.Windows.Forms.CheckBox
-    Friend WithEvents btnBIO_PADRAO As Secullum.ControlsNet.secBOTAO
+    Friend WithEvents btnBIO_PADRAO As Galnelia.ControlsNet.secBOTAO
     Friend WithEvents Label23 As System.Windows.Forms.Label
     Friend WithEvents Label18 As System.Windows.Forms.Label
     Friend WithEvents Label27 As System.Windows.Forms.Label
@@ -82,51 +82,51 @@ Partial Public Class frmCONFIG_PRIMMEACESSO
     Friend WithEvents Label21 As System.Windows.Forms.Label
     Friend WithEvents tabPERIFERICOS As System.Windows.Forms.TabPage
     Friend WithEvents Label56 As System.Windows.Forms.Label
-    Friend WithEvents cboMEN_SAI_L1 As Secullum.ControlsNet.secCOMBOBOX
+    Friend WithEvents cboMEN_SAI_L1 As Galnelia.ControlsNet.secCOMBOBOX
     Friend WithEvents Label57 As System.Windows.Forms.Label
     Friend WithEvents PictureBox19 As System.Windows.Forms.PictureBox
     Friend WithEvents Label58 As System.Windows.Forms.Label
     Friend WithEvents tabINDICE As System.Windows.Forms.TabPage
     Friend WithEvents Label20 As System.Windows.Forms.Label
-    Friend WithEvents txtULTIMOINDICE As Secullum.ControlsNet.secTEXT
+    Friend WithEvents txtULTIMOINDICE As Galnelia.ControlsNet.secTEXT
     Friend WithEvents chkDESATIVAR_ICMP As System.Windows.Forms.CheckBox
     Friend WithEvents lblTIMEOUTON As System.Windows.Forms.Label
     Friend WithEvents tabVERAO As System.Windows.Forms.TabPage
     Friend WithEvents chkHORARIO_VERAO As System.Windows.Forms.CheckBox
     Friend WithEvents Label59 As System.Windows.Forms.Label
-    Friend WithEvents btnVERAO_FIM As Secullum.ControlsNet.secFLATBOTAO
-    Friend WithEvents mskVERAO_FIM As Secullum.ControlsNet.secMASKED
+    Friend WithEvents btnVERAO_FIM As Galnelia.ControlsNet.secFLATBOTAO
+    Friend WithEvents mskVERAO_FIM As Galnelia.ControlsNet.secMASKED
     Friend WithEvents Label60 As System.Windows.Forms.Label
-    Friend WithEvents btnVERAO_INI As Secullum.ControlsNet.secFLATBOTAO
-    Friend WithEvents mskVERAO_INI As Secullum.ControlsNet.secMASKED
+    Friend WithEvents btnVERAO_INI As Galnelia.ControlsNet.secFLATBOTAO
+    Friend WithEvents mskVERAO_INI As Galnelia.ControlsNet.secMASKED
     Friend WithEvents Label61 As System.Windows.Forms.Label
     Friend WithEvents lblVERSAO As System.Windows.Forms.Label
     Friend WithEvents Label35 As System.Windows.Forms.Label
     Friend WithEvents chkENVIO_USB As System.Windows.Forms.CheckBox
     Friend WithEvents tbcSENSORES As System.Windows.Forms.TabControl
     Friend WithEvents tbpSENSOR1 As System.Windows.Forms.TabPage
-    Friend WithEvents cboSENSOR1 As Secullum.ControlsNet.secCOMBOBOX
+    Friend WithEvents cboSENSOR1 As Galnelia.ControlsNet.secCOMBOBOX
     ''' <summary>
     ''' CheckedItems and CheckedIndices list only the checked entries. An empty result means no box
     ''' is ticked, not that the list has no items.
     ''' </summary>
     Friend WithEvents clstSENSOR1 As System.Windows.Forms.CheckedListBox
     Friend WithEvents tbpSENSOR2 As System.Windows.Forms.TabPage
-    Friend WithEvents cboSENSOR2 As Secullum.ControlsNet.secCOMBOBOX
+    Friend WithEvents cboSENSOR2 As Galnelia.ControlsNet.secCOMBOBOX
     Friend WithEvents clstSENSOR2 As System.Windows.Forms.CheckedListBox
     Friend WithEvents tbpSENSOR3 As System.Windows.Forms.TabPage
-    Friend WithEvents cboSENSOR3 As Secullum.ControlsNet.secCOMBOBOX
+    Friend WithEvents cboSENSOR3 As Galnelia.ControlsNet.secCOMBOBOX
     Friend WithEvents clstSENSOR3 As System.Windows.Forms.CheckedListBox
     Friend WithEvents tbpSENSOR4 As System.Windows.Forms.TabPage
-    Friend WithEvents cboSENSOR4 As Secullum.ControlsNet.secCOMBOBOX
+    Friend WithEvents cboSENSOR4 As Galnelia.ControlsNet.secCOMBOBOX
     Friend WithEvents clstSENSOR4 As System.Windows.Forms.CheckedListBox
-    Friend WithEvents cboSENTIDO5 As Secullum.ControlsNet.secCOMBOBOX
-    Friend WithEvents cboSENTIDO_LEITOR_EXTERNO As Secullum.ControlsNet.secCOMBOBOX
-    Friend WithEvents cboTIPO_LEITORA5 As Secullum.ControlsNet.secCOMBOBOX
+    Friend WithEvents cboSENTIDO5 As Galnelia.ControlsNet.secCOMBOBOX
+    Friend WithEvents cboSENTIDO_LEITOR_EXTERNO As Galnelia.ControlsNet.secCOMBOBOX
+    Friend WithEvents cboTIPO_LEITORA5 As Galnelia.ControlsNet.secCOMBOBOX
     Friend WithEvents Label65 As System.Windows.Forms.Label
-    Friend WithEvents cboLEITOR_EXTERNO As Secullum.ControlsNet.secCOMBOBOX
+    Friend WithEvents cboLEITOR_EXTERNO As Galnelia.ControlsNet.secCOMBOBOX
     Friend WithEvents lblLEITORA_4 As System.Windows.Forms.Label
-    Friend WithEvents cboMODELO As Secullum.ControlsNet.secCOMBOBOX
+    Friend WithEvents cboMODELO As Galnelia.ControlsNet.secCOMBOBOX
     Friend WithEvents Label62 As System.Windows.Forms.Label
 
     Private configuracaoEquipamento As HenryPrimmeAcesso.sDadosConfigs

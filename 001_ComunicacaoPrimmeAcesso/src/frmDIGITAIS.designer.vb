@@ -36,24 +36,24 @@ Partial Class frmDIGITAIS
         Me.lblTITULO = New System.Windows.Forms.Label()
         Me.PictureBox1 = New System.Windows.Forms.PictureBox()
         Me.ToolTip = New System.Windows.Forms.ToolTip(Me.components)
-        Me.btnDESMARCAR_EQUIP = New Secullum.ControlsNet.secFLATBOTAO()
-        Me.btnMARCAR_EQUIP = New Secullum.ControlsNet.secFLATBOTAO()
-        Me.btnDESMARCAR_LOCAL = New Secullum.ControlsNet.secFLATBOTAO()
-        Me.btnMARCAR_LOCAL = New Secullum.ControlsNet.secFLATBOTAO()
+        Me.btnDESMARCAR_EQUIP = New Galnelia.ControlsNet.secFLATBOTAO()
+        Me.btnMARCAR_EQUIP = New Galnelia.ControlsNet.secFLATBOTAO()
+        Me.btnDESMARCAR_LOCAL = New Galnelia.ControlsNet.secFLATBOTAO()
+        Me.btnMARCAR_LOCAL = New Galnelia.ControlsNet.secFLATBOTAO()
         Me.Label2 = New System.Windows.Forms.Label()
         Me.Label1 = New System.Windows.Forms.Label()
         Me.dgvEQUIP = New System.Windows.Forms.DataGridView()
         Me.dgvLOCAIS = New System.Windows.Forms.DataGridView()
-        Me.btnRECEBER = New Secullum.ControlsNet.secBOTAO()
-        Me.btnLISTAR = New Secullum.ControlsNet.secBOTAO()
-        Me.btnAPAGAR_EQUIP = New Secullum.ControlsNet.secBOTAO()
-        Me.btnENVIAR = New Secullum.ControlsNet.secBOTAO()
-        Me.btnAPAGAR_LOCAL = New Secullum.ControlsNet.secBOTAO()
+        Me.btnRECEBER = New Galnelia.ControlsNet.secBOTAO()
+        Me.btnLISTAR = New Galnelia.ControlsNet.secBOTAO()
+        Me.btnAPAGAR_EQUIP = New Galnelia.ControlsNet.secBOTAO()
+        Me.btnENVIAR = New Galnelia.ControlsNet.secBOTAO()
+        Me.btnAPAGAR_LOCAL = New Galnelia.ControlsNet.secBOTAO()
         Me.lblT_LOCAL = New System.Windows.Forms.Label()
         Me.lblT_EQUIP = New System.Windows.Forms.Label()
-        Me.pnlCOMUNICANDO = New Secullum.ControlsNet.secPANEL()
+        Me.pnlCOMUNICANDO = New Galnelia.ControlsNet.secPANEL()
         Me.lblINFO = New System.Windows.Forms.Label()
-        Me.btnCANCELAR_COMU = New Secullum.ControlsNet.secBOTAO()
+        Me.btnCANCELAR_COMU = New Galnelia.ControlsNet.secBOTAO()
         Me.prbCOMUNICANDO = New System.Windows.Forms.ProgressBar()
         CType(Me.PictureBox1, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.dgvEQUIP, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -443,21 +443,21 @@ Partial Class frmDIGITAIS
     Friend WithEvents ToolTip As System.Windows.Forms.ToolTip
     Friend WithEvents Label2 As System.Windows.Forms.Label
     Friend WithEvents Label1 As System.Windows.Forms.Label
-    Friend WithEvents btnDESMARCAR_EQUIP As Secullum.ControlsNet.secFLATBOTAO
-    Friend WithEvents btnMARCAR_EQUIP As Secullum.ControlsNet.secFLATBOTAO
+    Friend WithEvents btnDESMARCAR_EQUIP As Galnelia.ControlsNet.secFLATBOTAO
+    Friend WithEvents btnMARCAR_EQUIP As Galnelia.ControlsNet.secFLATBOTAO
     Friend WithEvents dgvEQUIP As System.Windows.Forms.DataGridView
-    Friend WithEvents btnDESMARCAR_LOCAL As Secullum.ControlsNet.secFLATBOTAO
-    Friend WithEvents btnMARCAR_LOCAL As Secullum.ControlsNet.secFLATBOTAO
+    Friend WithEvents btnDESMARCAR_LOCAL As Galnelia.ControlsNet.secFLATBOTAO
+    Friend WithEvents btnMARCAR_LOCAL As Galnelia.ControlsNet.secFLATBOTAO
     Friend WithEvents dgvLOCAIS As System.Windows.Forms.DataGridView
-    Friend WithEvents btnRECEBER As Secullum.ControlsNet.secBOTAO
-    Friend WithEvents btnLISTAR As Secullum.ControlsNet.secBOTAO
-    Friend WithEvents btnAPAGAR_EQUIP As Secullum.ControlsNet.secBOTAO
-    Friend WithEvents btnENVIAR As Secullum.ControlsNet.secBOTAO
-    Friend WithEvents btnAPAGAR_LOCAL As Secullum.ControlsNet.secBOTAO
+    Friend WithEvents btnRECEBER As Galnelia.ControlsNet.secBOTAO
+    Friend WithEvents btnLISTAR As Galnelia.ControlsNet.secBOTAO
+    Friend WithEvents btnAPAGAR_EQUIP As Galnelia.ControlsNet.secBOTAO
+    Friend WithEvents btnENVIAR As Galnelia.ControlsNet.secBOTAO
+    Friend WithEvents btnAPAGAR_LOCAL As Galnelia.ControlsNet.secBOTAO
     Friend WithEvents lblT_LOCAL As System.Windows.Forms.Label
     Friend WithEvents lblT_EQUIP As System.Windows.Forms.Label
-    Friend WithEvents pnlCOMUNICANDO As Secullum.ControlsNet.secPANEL
+    Friend WithEvents pnlCOMUNICANDO As Galnelia.ControlsNet.secPANEL
     Friend WithEvents lblINFO As System.Windows.Forms.Label
-    Friend WithEvents btnCANCELAR_COMU As Secullum.ControlsNet.secBOTAO
+    Friend WithEvents btnCANCELAR_COMU As Galnelia.ControlsNet.secBOTAO
     Friend WithEvents prbCOMUNICANDO As System.Windows.Forms.ProgressBar
 End Class

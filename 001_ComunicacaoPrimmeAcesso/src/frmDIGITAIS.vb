@@ -246,7 +246,7 @@ Public Class frmDIGITAIS
 
             For Each row As DataGridViewRow In dgvLOCAIS.SelectedRows
                 banco.Inicia_Delete("funcionarios_digitais")
-                banco.Insere_Where("funcionario_id", CInt(row.Cells("funcionario_id").Value), Secullum.DBA.TiposCampos.Inteiro, "=")
+                banco.Insere_Where("funcionario_id", CInt(row.Cells("funcionario_id").Value), Galnelia.DBA.TiposCampos.Inteiro, "=")
                 banco.Atualiza()
                 ' Lets a Cancel click be handled between deletes.
                 Application.DoEvents()
@@ -288,7 +288,7 @@ Public Class frmDIGITAIS
     End Sub
 
     ''' <summary>
-    ''' Runs tarefa on a worker thread, but only after Conectar returns Conectado. The UI thread
+    ''' Runs tarefa on a worker thread, but only after Conectar returns OK. The UI thread
     ''' polls every 50 ms with DoEvents until the thread ends, so the caller resumes only after the
     ''' whole exchange. That pumping is also what lets the worker's Me.Invoke calls complete.
     ''' </summary>
@@ -299,7 +299,7 @@ Public Class frmDIGITAIS
                                                         objPRISMA.PortaRemota = porta
 
                                                         Dim resConectar = objPRISMA.Conectar(dadosEquipamento)
-                                                        If resConectar <> HenryPrimmeAcesso.ResultadoConectar.Conectado Then
+                                                        If resConectar <> HenryPrimmeAcesso.ResultadoConectar.OK Then
                                                             Mensagem(RetornaMensagemResultadoConectar(resConectar), MsgBoxStyle.Critical)
                                                         Else
                                                             tarefa()

@@ -26,27 +26,27 @@ Partial Class frmENVIAR
     Me.lblSTATUS = New System.Windows.Forms.Label()
     Me.Label1 = New System.Windows.Forms.Label()
     Me.PictureBox1 = New System.Windows.Forms.PictureBox()
-    Me.SecPANEL1 = New Secullum.ControlsNet.secPANEL()
+    Me.SecPANEL1 = New Galnelia.ControlsNet.secPANEL()
     Me.lnkFUNCIONARIOS = New System.Windows.Forms.LinkLabel()
     Me.lnkDATA_HORA = New System.Windows.Forms.LinkLabel()
-    Me.btnFECHAR = New Secullum.ControlsNet.secBOTAO()
-    Me.pnlCOMUNICANDO = New Secullum.ControlsNet.secPANEL()
+    Me.btnFECHAR = New Galnelia.ControlsNet.secBOTAO()
+    Me.pnlCOMUNICANDO = New Galnelia.ControlsNet.secPANEL()
     Me.lblINFO = New System.Windows.Forms.Label()
-    Me.btnCANCELAR_COMU = New Secullum.ControlsNet.secBOTAO()
+    Me.btnCANCELAR_COMU = New Galnelia.ControlsNet.secBOTAO()
     Me.prbCOMUNICANDO = New System.Windows.Forms.ProgressBar()
     Me.lblCOMUNICANDO = New System.Windows.Forms.Label()
-    Me.pnlSELECIONAR_DRIVE = New Secullum.ControlsNet.secPANEL()
-    Me.cboDRIVE = New Secullum.ControlsNet.secCOMBOBOX()
+    Me.pnlSELECIONAR_DRIVE = New Galnelia.ControlsNet.secPANEL()
+    Me.cboDRIVE = New Galnelia.ControlsNet.secCOMBOBOX()
     Me.Label3 = New System.Windows.Forms.Label()
     Me.Label2 = New System.Windows.Forms.Label()
-    Me.btnDRIVE_FECHAR = New Secullum.ControlsNet.secBOTAO()
-    Me.btnDRIVE_OK = New Secullum.ControlsNet.secBOTAO()
-    Me.pnlFINALIDADE_ARQUIVO = New Secullum.ControlsNet.secPANEL()
+    Me.btnDRIVE_FECHAR = New Galnelia.ControlsNet.secBOTAO()
+    Me.btnDRIVE_OK = New Galnelia.ControlsNet.secBOTAO()
+    Me.pnlFINALIDADE_ARQUIVO = New Galnelia.ControlsNet.secPANEL()
     Me.optUSB = New System.Windows.Forms.RadioButton()
     Me.optWEB_SERVICE = New System.Windows.Forms.RadioButton()
     Me.Label4 = New System.Windows.Forms.Label()
-    Me.btnFINALIDADE_ARQUIVO_FECHAR = New Secullum.ControlsNet.secBOTAO()
-    Me.btnFINALIDADE_ARQUIVO_OK = New Secullum.ControlsNet.secBOTAO()
+    Me.btnFINALIDADE_ARQUIVO_FECHAR = New Galnelia.ControlsNet.secBOTAO()
+    Me.btnFINALIDADE_ARQUIVO_OK = New Galnelia.ControlsNet.secBOTAO()
     CType(Me.PictureBox1, System.ComponentModel.ISupportInitialize).BeginInit()
     Me.SecPANEL1.SuspendLayout()
     Me.pnlCOMUNICANDO.SuspendLayout()
@@ -341,25 +341,25 @@ Partial Class frmENVIAR
   Friend WithEvents lblSTATUS As System.Windows.Forms.Label
   Friend WithEvents Label1 As System.Windows.Forms.Label
   Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
-  Friend WithEvents SecPANEL1 As Secullum.ControlsNet.secPANEL
-  Friend WithEvents btnFECHAR As Secullum.ControlsNet.secBOTAO
+  Friend WithEvents SecPANEL1 As Galnelia.ControlsNet.secPANEL
+  Friend WithEvents btnFECHAR As Galnelia.ControlsNet.secBOTAO
   Friend WithEvents lnkDATA_HORA As System.Windows.Forms.LinkLabel
   Friend WithEvents lnkFUNCIONARIOS As System.Windows.Forms.LinkLabel
-  Friend WithEvents pnlCOMUNICANDO As Secullum.ControlsNet.secPANEL
-  Friend WithEvents btnCANCELAR_COMU As Secullum.ControlsNet.secBOTAO
+  Friend WithEvents pnlCOMUNICANDO As Galnelia.ControlsNet.secPANEL
+  Friend WithEvents btnCANCELAR_COMU As Galnelia.ControlsNet.secBOTAO
   Friend WithEvents prbCOMUNICANDO As System.Windows.Forms.ProgressBar
   Friend WithEvents lblCOMUNICANDO As System.Windows.Forms.Label
   Friend WithEvents lblINFO As System.Windows.Forms.Label
-  Friend WithEvents pnlSELECIONAR_DRIVE As Secullum.ControlsNet.secPANEL
-  Friend WithEvents cboDRIVE As Secullum.ControlsNet.secCOMBOBOX
+  Friend WithEvents pnlSELECIONAR_DRIVE As Galnelia.ControlsNet.secPANEL
+  Friend WithEvents cboDRIVE As Galnelia.ControlsNet.secCOMBOBOX
   Friend WithEvents Label3 As System.Windows.Forms.Label
   Friend WithEvents Label2 As System.Windows.Forms.Label
-  Friend WithEvents btnDRIVE_FECHAR As Secullum.ControlsNet.secBOTAO
-  Friend WithEvents btnDRIVE_OK As Secullum.ControlsNet.secBOTAO
-  Friend WithEvents pnlFINALIDADE_ARQUIVO As Secullum.ControlsNet.secPANEL
+  Friend WithEvents btnDRIVE_FECHAR As Galnelia.ControlsNet.secBOTAO
+  Friend WithEvents btnDRIVE_OK As Galnelia.ControlsNet.secBOTAO
+  Friend WithEvents pnlFINALIDADE_ARQUIVO As Galnelia.ControlsNet.secPANEL
   Friend WithEvents optUSB As System.Windows.Forms.RadioButton
   Friend WithEvents optWEB_SERVICE As System.Windows.Forms.RadioButton
   Friend WithEvents Label4 As System.Windows.Forms.Label
-  Friend WithEvents btnFINALIDADE_ARQUIVO_FECHAR As Secullum.ControlsNet.secBOTAO
-  Friend WithEvents btnFINALIDADE_ARQUIVO_OK As Secullum.ControlsNet.secBOTAO
+  Friend WithEvents btnFINALIDADE_ARQUIVO_FECHAR As Galnelia.ControlsNet.secBOTAO
+  Friend WithEvents btnFINALIDADE_ARQUIVO_OK As Galnelia.ControlsNet.secBOTAO
 End Class

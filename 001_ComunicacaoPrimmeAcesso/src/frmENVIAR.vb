@@ -287,6 +287,8 @@ Public Class frmENVIAR
           ' values are kept whole.
           dadosFun.Pis = strLinha.Substring(50, 20).Trim.PadLeft(12, "0"c)
           dadosFun.Indice = TiraZerosEsquerda(strLinha.Substring(70, 20).Trim)
+          dadosFun.Cracha = dadosFun.Indice
+          dadosFun.Notificacao = dadosFun.Indice & " - " & dadosFun.Nome
 
           dadosFun.Referencias = dadosFun.Indice
           dadosFun.QuantReferencias = 1

@@ -110,7 +110,7 @@ Public Class frmENVIA_DIGITAL
                                              stCONFIGS.DesativarICMP = desativarIcmp
                                              Dim resultado = objPRISMA.Conectar(dadosEquipamento)
 
-                                             If resultado <> HenryPrimmeAcesso.ResultadoConectar.Conectado Then
+                                             If resultado <> HenryPrimmeAcesso.ResultadoConectar.OK Then
                                                  Mensagem(RetornaMensagemResultadoConectar(resultado), MsgBoxStyle.Critical)
                                              Else
                                                  tarefa.Invoke()

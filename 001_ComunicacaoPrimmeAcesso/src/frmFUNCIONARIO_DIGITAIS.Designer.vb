@@ -30,34 +30,34 @@ Partial Class frmFUNCIONARIO_DIGITAIS
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmFUNCIONARIO_DIGITAIS))
         Me.dgvGRADE = New System.Windows.Forms.DataGridView()
         Me.PictureBox1 = New System.Windows.Forms.PictureBox()
-        Me.btnINCLUIR = New Secullum.ControlsNet.secBOTAO()
-        Me.btnALTERAR = New Secullum.ControlsNet.secBOTAO()
-        Me.btnEXCLUIR = New Secullum.ControlsNet.secBOTAO()
+        Me.btnINCLUIR = New Galnelia.ControlsNet.secBOTAO()
+        Me.btnALTERAR = New Galnelia.ControlsNet.secBOTAO()
+        Me.btnEXCLUIR = New Galnelia.ControlsNet.secBOTAO()
         Me.lblNOME = New System.Windows.Forms.Label()
-        Me.pnlCAPTURA = New Secullum.ControlsNet.secPANEL()
-        Me.pnlAVISO = New Secullum.ControlsNet.secPANEL()
+        Me.pnlCAPTURA = New Galnelia.ControlsNet.secPANEL()
+        Me.pnlAVISO = New Galnelia.ControlsNet.secPANEL()
         Me.lblAVISO = New System.Windows.Forms.Label()
-        Me.btnAPAGAR_ULTIMA = New Secullum.ControlsNet.secFLATBOTAO()
-        Me.btnAPAGAR_TODAS = New Secullum.ControlsNet.secFLATBOTAO()
+        Me.btnAPAGAR_ULTIMA = New Galnelia.ControlsNet.secFLATBOTAO()
+        Me.btnAPAGAR_TODAS = New Galnelia.ControlsNet.secFLATBOTAO()
         Me.Label7 = New System.Windows.Forms.Label()
-        Me.pnlDIG_CAPS = New Secullum.ControlsNet.secPANEL()
+        Me.pnlDIG_CAPS = New Galnelia.ControlsNet.secPANEL()
         Me.lblQUALIDADE = New System.Windows.Forms.Label()
         Me.Label4 = New System.Windows.Forms.Label()
         Me.imgDIG_PRINC = New System.Windows.Forms.PictureBox()
-        Me.cmdCAPTURAR = New Secullum.ControlsNet.secBOTAO()
-        Me.cmdCAP_OK = New Secullum.ControlsNet.secBOTAO()
-        Me.cmdCAP_FECHAR = New Secullum.ControlsNet.secBOTAO()
+        Me.cmdCAPTURAR = New Galnelia.ControlsNet.secBOTAO()
+        Me.cmdCAP_OK = New Galnelia.ControlsNet.secBOTAO()
+        Me.cmdCAP_FECHAR = New Galnelia.ControlsNet.secBOTAO()
         Me.ToolTip = New System.Windows.Forms.ToolTip(Me.components)
-        Me.pnlEXCLUIR = New Secullum.ControlsNet.secPANEL()
-        Me.btnEXC_OK = New Secullum.ControlsNet.secBOTAO()
-        Me.btnEXC_FECHAR = New Secullum.ControlsNet.secBOTAO()
+        Me.pnlEXCLUIR = New Galnelia.ControlsNet.secPANEL()
+        Me.btnEXC_OK = New Galnelia.ControlsNet.secBOTAO()
+        Me.btnEXC_FECHAR = New Galnelia.ControlsNet.secBOTAO()
         Me.optEXC_ULTIMO = New System.Windows.Forms.RadioButton()
         Me.optEXC_TODAS = New System.Windows.Forms.RadioButton()
         Me.Label6 = New System.Windows.Forms.Label()
-        Me.pnlVER_DIGITAL = New Secullum.ControlsNet.secPANEL()
-        Me.cmdPIC_FECHAR = New Secullum.ControlsNet.secBOTAO()
+        Me.pnlVER_DIGITAL = New Galnelia.ControlsNet.secPANEL()
+        Me.cmdPIC_FECHAR = New Galnelia.ControlsNet.secBOTAO()
         Me.picVER_DIGITAL = New System.Windows.Forms.PictureBox()
-        Me.btnFECHAR = New Secullum.ControlsNet.secBOTAO()
+        Me.btnFECHAR = New Galnelia.ControlsNet.secBOTAO()
         Me.Label15 = New System.Windows.Forms.Label()
         CType(Me.dgvGRADE, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.PictureBox1, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -488,34 +488,34 @@ Partial Class frmFUNCIONARIO_DIGITAIS
     End Sub
     Friend WithEvents dgvGRADE As System.Windows.Forms.DataGridView
     Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
-    Friend WithEvents btnINCLUIR As Secullum.ControlsNet.secBOTAO
-    Friend WithEvents btnALTERAR As Secullum.ControlsNet.secBOTAO
-    Friend WithEvents btnEXCLUIR As Secullum.ControlsNet.secBOTAO
+    Friend WithEvents btnINCLUIR As Galnelia.ControlsNet.secBOTAO
+    Friend WithEvents btnALTERAR As Galnelia.ControlsNet.secBOTAO
+    Friend WithEvents btnEXCLUIR As Galnelia.ControlsNet.secBOTAO
     Friend WithEvents lblNOME As System.Windows.Forms.Label
-    Friend WithEvents pnlCAPTURA As Secullum.ControlsNet.secPANEL
-    Friend WithEvents cmdCAP_OK As Secullum.ControlsNet.secBOTAO
-    Friend WithEvents cmdCAP_FECHAR As Secullum.ControlsNet.secBOTAO
+    Friend WithEvents pnlCAPTURA As Galnelia.ControlsNet.secPANEL
+    Friend WithEvents cmdCAP_OK As Galnelia.ControlsNet.secBOTAO
+    Friend WithEvents cmdCAP_FECHAR As Galnelia.ControlsNet.secBOTAO
     Friend WithEvents imgDIG_PRINC As System.Windows.Forms.PictureBox
-    Friend WithEvents cmdCAPTURAR As Secullum.ControlsNet.secBOTAO
+    Friend WithEvents cmdCAPTURAR As Galnelia.ControlsNet.secBOTAO
     Friend WithEvents Label4 As System.Windows.Forms.Label
     Friend WithEvents lblQUALIDADE As System.Windows.Forms.Label
-    Friend WithEvents pnlDIG_CAPS As Secullum.ControlsNet.secPANEL
+    Friend WithEvents pnlDIG_CAPS As Galnelia.ControlsNet.secPANEL
     Friend WithEvents Label7 As System.Windows.Forms.Label
-    Friend WithEvents btnAPAGAR_ULTIMA As Secullum.ControlsNet.secFLATBOTAO
-    Friend WithEvents btnAPAGAR_TODAS As Secullum.ControlsNet.secFLATBOTAO
+    Friend WithEvents btnAPAGAR_ULTIMA As Galnelia.ControlsNet.secFLATBOTAO
+    Friend WithEvents btnAPAGAR_TODAS As Galnelia.ControlsNet.secFLATBOTAO
     Friend WithEvents ToolTip As System.Windows.Forms.ToolTip
-    Friend WithEvents pnlEXCLUIR As Secullum.ControlsNet.secPANEL
-    Friend WithEvents btnEXC_OK As Secullum.ControlsNet.secBOTAO
-    Friend WithEvents btnEXC_FECHAR As Secullum.ControlsNet.secBOTAO
+    Friend WithEvents pnlEXCLUIR As Galnelia.ControlsNet.secPANEL
+    Friend WithEvents btnEXC_OK As Galnelia.ControlsNet.secBOTAO
+    Friend WithEvents btnEXC_FECHAR As Galnelia.ControlsNet.secBOTAO
     Friend WithEvents optEXC_ULTIMO As System.Windows.Forms.RadioButton
     Friend WithEvents optEXC_TODAS As System.Windows.Forms.RadioButton
     Friend WithEvents Label6 As System.Windows.Forms.Label
-    Friend WithEvents pnlVER_DIGITAL As Secullum.ControlsNet.secPANEL
-    Friend WithEvents cmdPIC_FECHAR As Secullum.ControlsNet.secBOTAO
+    Friend WithEvents pnlVER_DIGITAL As Galnelia.ControlsNet.secPANEL
+    Friend WithEvents cmdPIC_FECHAR As Galnelia.ControlsNet.secBOTAO
     Friend WithEvents picVER_DIGITAL As System.Windows.Forms.PictureBox
-    Friend WithEvents pnlAVISO As Secullum.ControlsNet.secPANEL
+    Friend WithEvents pnlAVISO As Galnelia.ControlsNet.secPANEL
     Friend WithEvents lblAVISO As System.Windows.Forms.Label
-    Friend WithEvents btnFECHAR As Secullum.ControlsNet.secBOTAO
+    Friend WithEvents btnFECHAR As Galnelia.ControlsNet.secBOTAO
     Friend WithEvents Label15 As System.Windows.Forms.Label
 
 End Class

@@ -1,5 +1,5 @@
 Imports System.Text
-Imports Secullum.Traducao
+Imports Galnelia.Traducao
 
 Public Class frmFUNCIONARIO_DIGITAIS
     Private _pessoaNIdentificador As String

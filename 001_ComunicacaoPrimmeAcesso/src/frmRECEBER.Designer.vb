@@ -26,9 +26,9 @@ Partial Class frmRECEBER
         Me.lblSTATUS = New System.Windows.Forms.Label()
         Me.Label1 = New System.Windows.Forms.Label()
         Me.PictureBox1 = New System.Windows.Forms.PictureBox()
-        Me.SecPANEL1 = New Secullum.ControlsNet.secPANEL()
+        Me.SecPANEL1 = New Galnelia.ControlsNet.secPANEL()
         Me.lblRECEBENDO = New System.Windows.Forms.Label()
-        Me.btnCANCELAR_COMU = New Secullum.ControlsNet.secBOTAO()
+        Me.btnCANCELAR_COMU = New Galnelia.ControlsNet.secBOTAO()
         Me.prbCOMUNICANDO = New System.Windows.Forms.ProgressBar()
         CType(Me.PictureBox1, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SecPANEL1.SuspendLayout()
@@ -133,8 +133,8 @@ Partial Class frmRECEBER
     Friend WithEvents lblSTATUS As System.Windows.Forms.Label
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
-    Friend WithEvents SecPANEL1 As Secullum.ControlsNet.secPANEL
+    Friend WithEvents SecPANEL1 As Galnelia.ControlsNet.secPANEL
     Friend WithEvents lblRECEBENDO As System.Windows.Forms.Label
-    Friend WithEvents btnCANCELAR_COMU As Secullum.ControlsNet.secBOTAO
+    Friend WithEvents btnCANCELAR_COMU As Galnelia.ControlsNet.secBOTAO
     Friend WithEvents prbCOMUNICANDO As System.Windows.Forms.ProgressBar
 End Class

@@ -1,8 +1,8 @@
 Public Class frmRECEBER
-    Dim WithEvents objPRISMA As New GarvedexPrimmeAcesso
+    Dim WithEvents objPRISMA As New HenryPrimmeAcesso
     Private thrCOMUNICACAO As System.Threading.Thread
-    Private dadosEquipamento As GarvedexPrimmeAcesso.stuEQUIPAMENTO
-    Private stCONFIGS As GarvedexPrimmeAcesso.sDadosConfigs
+    Private dadosEquipamento As HenryPrimmeAcesso.stuEQUIPAMENTO
+    Private stCONFIGS As HenryPrimmeAcesso.sDadosConfigs
     Private porta As UInt16
     Private desativarIcmp As Boolean
  
@@ -57,7 +57,7 @@ Public Class frmRECEBER
     End Sub
 
     Private Sub Receber()
-        Dim dadosResposta As New GarvedexPrimmeAcesso.stuRESPOSTA_OFFLINE
+        Dim dadosResposta As New HenryPrimmeAcesso.stuRESPOSTA_OFFLINE
 
         Try
             objPRISMA.IPRemoto = Configs.IP
@@ -102,7 +102,7 @@ Public Class frmRECEBER
                             sb.Append(Configs.Numero.PadLeft(3, "0"c))
                             sb.Append(" ")
                             ' Any type other than Saida is written as an entry.
-                            sb.Append(If(item.TipoRegistro = GarvedexPrimmeAcesso.TiposRegistroAcesso.Saida, "S", "E"))
+                            sb.Append(If(item.TipoRegistro = HenryPrimmeAcesso.TiposRegistroAcesso.Saida, "S", "E"))
                             streamWriter.WriteLine(sb.ToString)
                         End If
                     Next

@@ -25,8 +25,8 @@ Partial Class frmREJEITADAS
         Dim DataGridViewCellStyle8 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle()
         Dim DataGridViewCellStyle9 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle()
         Me.dgvGRADE = New System.Windows.Forms.DataGridView()
-        Me.btnSALVAR = New Secullum.ControlsNet.secBOTAO()
-        Me.btnFECHAR = New Secullum.ControlsNet.secBOTAO()
+        Me.btnSALVAR = New Galnelia.ControlsNet.secBOTAO()
+        Me.btnFECHAR = New Galnelia.ControlsNet.secBOTAO()
         Me.lblSTATUS = New System.Windows.Forms.Label()
         Me.Label1 = New System.Windows.Forms.Label()
         CType(Me.dgvGRADE, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -139,8 +139,8 @@ Partial Class frmREJEITADAS
 
     End Sub
     Friend WithEvents dgvGRADE As System.Windows.Forms.DataGridView
-    Friend WithEvents btnSALVAR As Secullum.ControlsNet.secBOTAO
-    Friend WithEvents btnFECHAR As Secullum.ControlsNet.secBOTAO
+    Friend WithEvents btnSALVAR As Galnelia.ControlsNet.secBOTAO
+    Friend WithEvents btnFECHAR As Galnelia.ControlsNet.secBOTAO
     Friend WithEvents lblSTATUS As System.Windows.Forms.Label
     Friend WithEvents Label1 As System.Windows.Forms.Label
 End Class

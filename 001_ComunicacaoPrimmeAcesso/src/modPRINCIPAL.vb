@@ -1,12 +1,13 @@
-Imports HenryPrimmeAcesso
-Imports Secullum.Traducao
+Imports ComunicacaoPrimmeAcesso.HenryPrimmeAcesso
+Imports Galnelia.Traducao
 Imports System.IO
 Imports System.Text
 Imports System.Threading
 
 Module modPRINCIPAL
 
-    Public Traducao As New Secullum.Traducao.Traducao
+    Public Traducao As New Galnelia.Traducao.Traducao
+    Public Delegate Sub VoidAction()
     Private Const minhaChave = "<CHAVE_SECRETA>"
 
     Public Enum TipoLeitora
@@ -93,7 +94,7 @@ Module modPRINCIPAL
 
 
     End Sub
-    Public Function Procura_Item_Combo(ByRef xCOMBO As Secullum.ControlsNet.secCOMBOBOX, ByVal xTEXTO As String) As Boolean
+    Public Function Procura_Item_Combo(ByRef xCOMBO As Galnelia.ControlsNet.secCOMBOBOX, ByVal xTEXTO As String) As Boolean
         xCOMBO.SelectedIndex = -1
         For i As Integer = 0 To xCOMBO.Items.Count - 1
             If CType(xCOMBO.Items(i), DataRowView).Row.Item(0).ToString = xTEXTO Then
@@ -490,7 +491,7 @@ Module modPRINCIPAL
     End Function
 
     Public Function RetornaListaNiveisPessoaEquipamento(PessoaID As Integer, EquipamentoID As Integer) As List(Of Integer)
-        Dim Conn As Secullum.DBA.IDBConnection = (New BancoDeDados).RetornaConexao
+        Dim Conn As Galnelia.DBA.IDBConnection = (New BancoDeDados).RetornaConexao
         Dim ListaNivelID As New List(Of Integer)
 
         Using TabPessoa As DataTable = Conn.RetornaTabela("select nivel_id from pessoas where id = " & PessoaID.ToString, 0)
