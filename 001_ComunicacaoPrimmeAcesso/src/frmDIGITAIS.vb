@@ -246,7 +246,7 @@ Public Class frmDIGITAIS
 
             For Each row As DataGridViewRow In dgvLOCAIS.SelectedRows
                 banco.Inicia_Delete("funcionarios_digitais")
-                banco.Insere_Where("funcionario_id", CInt(row.Cells("funcionario_id").Value), Galnelia.DBA.TiposCampos.Inteiro, "=")
+                banco.Insere_Where("funcionario_id", CInt(row.Cells("funcionario_id").Value), Galnelia.DBA.TiposCampos.Int, "=")
                 banco.Atualiza()
                 ' Lets a Cancel click be handled between deletes.
                 Application.DoEvents()
