@@ -2893,7 +2893,7 @@ Public Class Online
                                                           .Conectado = False}
 
             Dim novoComunicacao As New WatchCommOnline(dr.Item("codigo").ToString, ehDimep, Online.CaminhoAplicacao)
-            m_gerenciadorWatchComm.Add(novoEquipamento.ID, novoComunicacao)
+            m_gerenciadorWatchComm.Add(CInt(novoEquipamento.Codigo), novoComunicacao)
 
             novoEquipamento.ComunicacaoEquipamento = novoComunicacao
             'Adicionando as ações do equipamento Online a solução
@@ -2903,7 +2903,7 @@ Public Class Online
 
             equipamentos.Add(novoEquipamento)
 
-            m_gerenciadorWatchComm(novoEquipamento.ID).IniciarOnline()
+            m_gerenciadorWatchComm(CInt(novoEquipamento.Codigo)).IniciarOnline()
 
         Catch ex As Exception
             Log.GravaLog(ex)
