@@ -1,30 +1,55 @@
 ' Stand-in for org.cesar.dmplight.watchComm.impl.WatchComm (Dimep "DMP Light" API): the connection to one simulated clock.
+Imports org.cesar.dmplight.watchComm.business
+
 Namespace impl
     Public Class WatchComm
+        Friend ReadOnly Relogio As Relogio
+        Private m_conectado As Boolean
+        Private m_lote() As MRPRecord
+
+        Friend Sub New(ByVal relogio As Relogio)
+            Me.Relogio = relogio
+        End Sub
+
         Public ReadOnly Property Connected As Boolean
             Get
-                Throw New NotImplementedException
+                Return m_conectado
             End Get
         End Property
 
         Public Sub OpenConnection()
-            Throw New NotImplementedException
+            m_conectado = True
         End Sub
 
         Public Sub CloseConnection()
-            Throw New NotImplementedException
+            m_conectado = False
         End Sub
 
+        ''' <summary>Nothing while the connection is closed.</summary>
         Public Function GetPrintPointStatus() As printpoint.PrintPointStatusMessage
-            Throw New NotImplementedException
+            If Not m_conectado Then Return Nothing
+            Return New printpoint.PrintPointStatusMessage
         End Function
 
-        Public Function InquiryMRPRecords(ByVal a As Boolean, ByVal b As Boolean, ByVal c As Boolean, ByVal d As Boolean) As business.MRPRecord()
-            Throw New NotImplementedException
+        ''' <summary>The clock keeps marking-point records only: asked for other kinds alone, it has none.</summary>
+        Public Function InquiryMRPRecords(ByVal empresa As Boolean, ByVal ajustes As Boolean, ByVal marcacoes As Boolean, ByVal funcionarios As Boolean) As MRPRecord()
+            If Not m_conectado Then Throw New InvalidOperationException("Sem conexão com o relógio")
+            SyncLock Relogio
+                m_lote = If(marcacoes, Relogio.Lote(), Nothing)
+                Return m_lote
+            End SyncLock
         End Function
 
-        Public Function ConfirmationReceiptMRPRecords() As business.MRPRecord()
-            Throw New NotImplementedException
+        ''' <summary>Moves the MRP pointer past the last records read and returns the next ones (Nothing when none).</summary>
+        Public Function ConfirmationReceiptMRPRecords() As MRPRecord()
+            If Not m_conectado Then Throw New InvalidOperationException("Sem conexão com o relógio")
+            SyncLock Relogio
+                If m_lote Is Nothing Then Return Nothing
+                Relogio.Ponteiro += m_lote.Length
+                Relogio.Salvar()
+                m_lote = Relogio.Lote()
+                Return m_lote
+            End SyncLock
         End Function
     End Class
 End Namespace
