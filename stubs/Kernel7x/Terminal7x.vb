@@ -124,8 +124,8 @@ Friend Class Terminal7x
         Directory.CreateDirectory(Alternativo.Pasta())
         Using sw As New StreamWriter(Arquivo("_memoria.txt"), False, Encoding.GetEncoding(1252))
             sw.WriteLine("[terminal]")
-            sw.WriteLine("numero=" & Numero & vbCrLf & "conexao=" & Conexao & vbCrLf & "modo=" & If(Online, "online", "offline"))
-            sw.WriteLine("conectado=" & (Conectado And Ligado) & vbCrLf & "relogio=" & Agora.ToString("dd/MM/yyyy HH:mm:ss"))
+            sw.WriteLine("numero=" & Numero & Environment.NewLine & "conexao=" & Conexao & Environment.NewLine & "modo=" & If(Online, "online", "offline"))
+            sw.WriteLine("conectado=" & (Conectado And Ligado) & Environment.NewLine & "relogio=" & Agora.ToString("dd/MM/yyyy HH:mm:ss"))
             For Each secao As KeyValuePair(Of String, List(Of String)) In Memoria
                 sw.WriteLine("[" & secao.Key & "]")
                 secao.Value.ForEach(AddressOf sw.WriteLine)
