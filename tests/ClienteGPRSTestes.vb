@@ -8,12 +8,17 @@ Imports Xunit
 Public Class ProdutoHenry7x
     Implements IDisposable
 
-    Public ReadOnly Pasta As String = CriarPasta()
-    Public ReadOnly Servidor As Online
+    Public Pasta As String
+    Public Servidor As Online
     Public Shared ReadOnly Cp1252 As Encoding = Encoding.GetEncoding(1252)
 
     ''' <summary>terminais: (codigo, tipo_com, modo do .c7x, biometria, catraca)</summary>
     Public Sub New(ByVal ParamArray terminais()() As Integer)
+        NaThread(Sub() Criar(terminais))
+    End Sub
+
+    Private Sub Criar(ByVal terminais()() As Integer)
+        Pasta = CriarPasta()
         Environment.SetEnvironmentVariable("KERNEL7X_PASTA", Pasta)
         Directory.CreateDirectory(Pasta & "h7x")
         For Each t() As Integer In terminais
@@ -32,7 +37,14 @@ Public Class ProdutoHenry7x
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Servidor.Finalizar()
+        NaThread(AddressOf Servidor.Finalizar)
+    End Sub
+
+    ''' <summary>Numa thread própria: no Mono o ServiceHost deixa uma transação ambiente na thread que o abre.</summary>
+    Public Shared Sub NaThread(ByVal acao As Threading.ThreadStart)
+        Dim t As New Threading.Thread(acao)
+        t.Start()
+        t.Join()
     End Sub
 
     ''' <summary>Roda "ClienteGPRS.exe args" na pasta e devolve as linhas de resultadogprs.txt.</summary>
