@@ -10,7 +10,9 @@ Public Module Produto
         Dim pasta As String = IO.Path.Combine(IO.Path.GetTempPath(), "produto-" & Guid.NewGuid().ToString("N").Substring(0, 8)) & IO.Path.DirectorySeparatorChar
         IO.Directory.CreateDirectory(pasta)
         Using conexao As New SqliteConnection("Data Source=" & pasta & "psec.dat;Version=3;Enlist=N;")
-            conexao.Open()
+            Using New Transactions.TransactionScope(Transactions.TransactionScopeOption.Suppress)
+                conexao.Open()
+            End Using
             Using cmd As New SqliteCommand(IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "psec.sql")), conexao)
                 cmd.ExecuteNonQuery()
             End Using
