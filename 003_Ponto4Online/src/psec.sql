@@ -70,3 +70,17 @@ CREATE TABLE acessos_negados (
 
 INSERT INTO configs (nome, valor) VALUES ('IPServidor', '127.0.0.1');
 INSERT INTO configs (nome, valor) VALUES ('IPServidorManual', 'TRUE');
+
+-- Relógios Dimep e Madis Rodbel (WatchCommOnline): os modelos (equipamentos.tipo) e a empresa que
+-- EnviarEmpresaMadisDimep manda ao relógio (a primeira por id).
+INSERT INTO equipamentos_modelos (id, marca, descricao) VALUES (100, 'DIMEP', 'Relógio Dimep');
+INSERT INTO equipamentos_modelos (id, marca, descricao) VALUES (101, 'MADIS RODBEL', 'Relógio Madis Rodbel');
+
+CREATE TABLE empresas (
+    id INTEGER PRIMARY KEY,
+    razao_social TEXT NOT NULL,
+    local TEXT,
+    documento TEXT,
+    cei TEXT,
+    tipo INTEGER NOT NULL DEFAULT 0
+);
