@@ -6,7 +6,11 @@ Imports Xunit
 Public Class WatchCommTestes
 
     Private Shared Function Preparar(ByVal batidasDimep() As String, ByVal batidasMadis() As String) As String
-        Dim pasta As String = CriarPasta()
+        Dim pasta As String
+        ' No Mono, o ServiceHost.Open de um teste anterior deixa uma transação ambiente concluída nesta thread.
+        Using New Transactions.TransactionScope(Transactions.TransactionScopeOption.Suppress)
+            pasta = CriarPasta()
+        End Using
         Consultar(pasta, "insert into equipamentos (id, codigo, tipo) values (10, 1, 100), (11, 2, 101)")
         Consultar(pasta, "insert into funcionarios (id, n_identificador, nome, pis) values (1, '100', 'Ana', '12345678901'), (2, '200', 'Bruno', '10987654321')")
         Consultar(pasta, "insert into empresas (razao_social, documento) values ('Empresa Teste', '12345678000199')")
