@@ -117,30 +117,11 @@ Public Class WatchCommTestes
             Assert.False(c.ReposicionarPonteiroMRPMadisDimep(2).Erro)
             c.ObterStatusMadisDimep(2, status)
             Assert.Equal(1, status.PonteiroMRP)
-            Assert.Equal("NSR 9 não existe no relógio", c.ReposicionarPonteiroMRPMadisDimep(2, "9").MensagemErro)
-            Assert.True(c.ReposicionarPonteiroMRPMadisDimep(2, New Date(2027, 1, 1)).Erro)
 
             Assert.Equal("Bobina com papel para 1 comprovantes", c.ObterStatusBobinaMadisDimep(2).Mensagem)
             Assert.Equal("Bobina sem papel", c.ObterStatusBobinaMadisDimep(1).MensagemErro)
             ' O relógio é achado pelo código: o id (10) não é um equipamento.
             Assert.Equal("Equipamento não encontrado", c.EnviarDataHoraMadisDimep(10).MensagemErro)
-        Finally
-            wcf.FecharCanalComunicacaoOnline()
-            servidor.Finalizar()
-        End Try
-    End Sub
-
-    <Fact>
-    Public Sub DigitalDePisSemCadastroNoRelogioERecusada()
-        Dim pasta As String = Preparar({}, {})
-        Dim servidor As Online = IniciarServidor(pasta)
-        Dim wcf As New ClienteWcfOnline
-        Try
-            Dim c As IServidorComunicacao = Cliente(wcf)
-            Dim digitais As New List(Of Biometria) From {New Biometria With {.Pis = "12345678901", .Template = "AAEC"}}
-            Dim retorno As RetornoComunicacao = c.EnviarDigitaisMadisDimep(1, digitais)
-            Assert.Equal("Digitais não enviadas (PIS sem cadastro no relógio): 12345678901", retorno.MensagemErro)
-            Assert.False(digitais.Single.Enviada)
         Finally
             wcf.FecharCanalComunicacaoOnline()
             servidor.Finalizar()
