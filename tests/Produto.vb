@@ -9,11 +9,13 @@ Public Module Produto
     Public Function CriarPasta() As String
         Dim pasta As String = IO.Path.Combine(IO.Path.GetTempPath(), "produto-" & Guid.NewGuid().ToString("N").Substring(0, 8)) & IO.Path.DirectorySeparatorChar
         IO.Directory.CreateDirectory(pasta)
+        Using New Transactions.TransactionScope(Transactions.TransactionScopeOption.Suppress)
         Using conexao As New SqliteConnection("Data Source=" & pasta & "psec.dat;Version=3;Enlist=N;")
             conexao.Open()
             Using cmd As New SqliteCommand(IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "psec.sql")), conexao)
                 cmd.ExecuteNonQuery()
             End Using
+        End Using
         End Using
         Microsoft.Win32.Registry.SetValue("HKEY_USERS\.DEFAULT\Control Panel\International", "sShortDate", "dd/MM/yyyy")
         Return pasta
