@@ -216,7 +216,7 @@ B AcionarRele2(int n) { UNIDADE(n) escreve(n, "RELE 2 ACIONADO por %ds", u->cfg.
 B LiberarCatracaEntrada(int n) { UNIDADE(n) u->liberada = 1; escreve(n, "CATRACA LIBERADA ENTRADA"); return 0; }
 B LiberarCatracaSaida(int n) { UNIDADE(n) u->liberada = 2; escreve(n, "CATRACA LIBERADA SAIDA"); return 0; }
 
-/* Cartao com ate 16 caracteres; nos bilhetes a unidade completa com zeros a esquerda ate 16. */
+/* A unidade informa o cartao com 16 digitos: completa com zeros a esquerda (no maximo 16 caracteres). */
 static void copia_cartao(char *dst, const char *src, int completar) {
     size_t l = strlen(src);
     if (l > 16) l = 16;
@@ -266,7 +266,7 @@ B ReceberDadosOnLine(int n, B *origem, B *compl, char *cartao, B *dia, B *mes, B
             escreve(n, "IGNORADO (%s) %s", strcmp(cmd, "GIRO") == 0 ? "catraca travada" : "entrada nao habilitada", l);
             continue;
         }
-        copia_cartao(cartao, c, 0);
+        copia_cartao(cartao, c, c[0] != 0);
         if (*origem != 6) { snprintf(u->ultimo, sizeof u->ultimo, "%s", cartao); u->liberada = 0; }
         time_t t = time(NULL);
         struct tm *tm = localtime(&t);
