@@ -1,7 +1,7 @@
 /* Stand-in for EasyInner.dll (Topdata Inner SDK): simulated Inner units, only the functions Inner.vb calls. */
 /* Pasta: $EASYINNER_PASTA, senao InnerCom ao lado desta biblioteca (a pasta do produto).
    unidadeNNN.txt: o que acontece na unidade NNN (a unidade existe se o arquivo existe); linhas:
-     BATIDA;dd/MM/yy;HH:mm;tipo;cartao   batida off-line na memoria (tipo 10 entrada, 11 saida)
+     BATIDA;dd/MM/yy;HH:mm;tipo;cartao   batida off-line na memoria (tipo 11 saida; 10, ou outro abaixo de 12, entrada)
      CARTAO;E|S;cartao  CARTAO2;E|S;cartao  TECLADO;E|S;numero   leituras on-line (leitor 1, leitor 2, teclado)
      GIRO                                 a pessoa gira a catraca liberada   TEMPO   tempo esgotado
    Cada linha sai do arquivo quando a unidade a usa. servidorNNN.txt: o que o servidor enviou. */
@@ -36,7 +36,7 @@ typedef struct {
 static Config staged;
 static Mudanca smud;
 static Unidade unid[1000];
-static int porta_aberta = 0, tipo_conexao = 0;
+static int porta_aberta = 0, porta = 0, tipo_conexao = 0;
 static char pasta[1024];
 
 static Unidade *u_(int n) { return (n >= 0 && n < 1000) ? &unid[n] : NULL; }
@@ -109,8 +109,9 @@ static void cfg_texto(char *s, size_t m, const Config *c) {
 
 B DefinirTipoConexao(B tipo) { if (tipo > 1) return 9; tipo_conexao = tipo; return 0; }
 
-B AbrirPortaComunicacao(int porta) {
+B AbrirPortaComunicacao(int p_) {
     const char *p = getenv("EASYINNER_PASTA");
+    porta = p_;
     Dl_info info;
     if (p && *p) snprintf(pasta, sizeof pasta, "%s", p);
     else if (dladdr((void *)AbrirPortaComunicacao, &info) && info.dli_fname) {
@@ -119,7 +120,7 @@ B AbrirPortaComunicacao(int porta) {
         snprintf(b ? b : pasta, sizeof pasta - (b ? b - pasta : 0), "/InnerCom");
     }
     mkdir(pasta, 0777);
-    porta_aberta = tipo_conexao ? 3570 : porta + 1000;
+    porta_aberta = 1;
     for (int n = 0; n < 1000; n++) unid[n].conectada = 0;
     return 0;
 }
@@ -133,8 +134,7 @@ void FecharPortaComunicacao(void) {
 
 B Ping(int n) {
     UNIDADE(n)
-    if (!u->conectada && tipo_conexao) escreve(n, "CONECTADA TCP/IP porta 3570");
-    if (!u->conectada && !tipo_conexao) escreve(n, "CONECTADA serial COM%d", porta_aberta - 1000);
+    if (!u->conectada) escreve(n, tipo_conexao ? "CONECTADA TCP/IP porta %d" : "CONECTADA serial COM%d", porta);
     u->conectada = 1;
     return 0;
 }
