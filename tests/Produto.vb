@@ -11,7 +11,9 @@ Public Module Produto
         IO.Directory.CreateDirectory(pasta)
         Using New Transactions.TransactionScope(Transactions.TransactionScopeOption.Suppress)
         Using conexao As New SqliteConnection("Data Source=" & pasta & "psec.dat;Version=3;Enlist=N;")
-            conexao.Open()
+            Using New Transactions.TransactionScope(Transactions.TransactionScopeOption.Suppress)
+                conexao.Open()
+            End Using
             Using cmd As New SqliteCommand(IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "psec.sql")), conexao)
                 cmd.ExecuteNonQuery()
             End Using
