@@ -17,7 +17,7 @@ Friend Module Banco
 
     ''' <summary>Id of the employee with this identifier (or PIS), or -1.</summary>
     Friend Function FuncionarioId(ByVal conn As IDBConnection, ByVal identificador As String, ByVal tipo As TipoCampoImportacao) As Integer
-        conn.PreparaSelectComando("select id from funcionarios where " & If(tipo = TipoCampoImportacao.cimPIS, "cast(pis as integer) = cast(@v as integer)", "n_identificador = @v"))
+        conn.PreparaSelectComando("select id from funcionarios where " & If(tipo = TipoCampoImportacao.cimPIS, "cast(pis as integer) = cast(@v as integer)", "ltrim(n_identificador, '0') = ltrim(@v, '0')"))
         conn.Insere_Parametro("@v", identificador.Trim(), TiposCampos.Texto)
         Using dt As DataTable = conn.RetornaSelectComando()
             Return If(dt.Rows.Count > 0, CInt(dt.Rows(0)(0)), -1)
