@@ -227,7 +227,7 @@ Public Class ClienteGPRSTestes
 
     <Fact>
     Public Sub QuantidadeErradaDeParametrosTerminaComErro()
-        Assert.Equal({"True", "Parametros invalidos: Sirenes 3 (Quantidade de parametros invalida)"}, p.Rodar("Sirenes", "3"))
+        Assert.Equal({"True", "Parametros invalidos: Sirenes 3 (Operacao ou quantidade de parametros invalida)"}, p.Rodar("Sirenes", "3"))
     End Sub
 
 End Class
