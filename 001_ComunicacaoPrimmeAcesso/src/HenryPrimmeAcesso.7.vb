@@ -554,6 +554,20 @@ Partial Public Class HenryPrimmeAcesso
 
     End Function
 
+    ''' <summary>
+    ''' The "horarios" keyword: the periods and schedules of per_sai.txt and lst_sai.txt go to the terminal
+    ''' over one connection, periods first since the schedules refer to them.
+    ''' </summary>
+    Public Function EnviaHorariosPeriodos(ByRef DadosEquip As stuEQUIPAMENTO) As stuRESPOSTA_OFFLINE
+        Dim horarios As List(Of sDadosHorario) = RetornaListaHorariosPeriodos()
+        Dim conexao As ResultadoConectar = Conectar(DadosEquip)
+        If conexao <> ResultadoConectar.OK Then Return New stuRESPOSTA_OFFLINE With {.ErroComunicacao = True, .MensagemErro = RetornaMensagemErro(conexao)}
+        Dim ret As stuRESPOSTA_OFFLINE = EnviaPeriodos(horarios)
+        If Not ret.ErroComunicacao Then ret = EnviaHorarios(horarios)
+        Desconectar()
+        Return ret
+    End Function
+
     Private Function RetornaListaHorariosPeriodos() As List(Of sDadosHorario)
 
         Dim ConexaoDB As IDBConnection = (New BancoDeDados).RetornaConexao

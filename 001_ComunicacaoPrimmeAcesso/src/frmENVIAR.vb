@@ -71,6 +71,10 @@ Public Class frmENVIAR
         EnviarFuncionarios()
       End If
 
+      If Configs.HorariosAutomatico Then
+        EnviarHorarios()
+      End If
+
       End
     End If
   End Sub
@@ -252,6 +256,20 @@ Public Class frmENVIAR
       Mensagem(Traducao.TraduzPalavra("Houve um erro desconhecido durante a comunicação. Consulte o log de erros para maiores detalhes.", False, False), MsgBoxStyle.Critical)
     End Try
 
+  End Sub
+
+  Private Sub EnviarHorarios()
+    Try
+      Dim resp As HenryPrimmeAcesso.stuRESPOSTA_OFFLINE = Me.objPRIMME.EnviaHorariosPeriodos(Me.dadosEquipamento)
+      If resp.ErroComunicacao Then
+        Mensagem(resp.MensagemErro, MsgBoxStyle.Critical)
+      Else
+        Mensagem(Traducao.TraduzPalavra("Horários enviados com êxito", False, False), MsgBoxStyle.Information)
+      End If
+    Catch ex As Exception
+      GravaErro(ex)
+      Mensagem(Traducao.TraduzPalavra("Houve um erro desconhecido durante a comunicação. Consulte o log de erros para maiores detalhes.", False, False), MsgBoxStyle.Critical)
+    End Try
   End Sub
 
   Private Sub AtualizaMensagemStatus(ByVal mensagem As String) Handles objPRIMME.Mensagem

@@ -336,7 +336,7 @@ Module modPRINCIPAL
     End Function
 
     Public Sub Mensagem(ByVal msg As String, ByVal estilo As MsgBoxStyle)
-        If Configs.BatidasAutomatico = True Or Configs.FuncionariosAutomatico = True Or Configs.DataAutomatico = True Then
+        If Configs.BatidasAutomatico = True Or Configs.FuncionariosAutomatico = True Or Configs.DataAutomatico = True Or Configs.HorariosAutomatico = True Then
             GravaLog(msg)
         Else
             MsgBox(msg, estilo)

@@ -32,9 +32,9 @@ Partial Public Class Terminal
     Private ReadOnly _arquivoBatidas As String
     Private _linhasLidas As Integer
 
-    Public Sub New(ByVal ip As String, ByVal porta As Integer, ByVal modelo As String, ByVal numero As String, ByVal arquivoBatidas As String)
+    Public Sub New(ByVal ip As String, ByVal porta As Integer, ByVal modelo As String, ByVal numeroEquip As String, ByVal arquivoBatidas As String)
         _arquivoBatidas = arquivoBatidas
-        For Each par As String In ("NR_EQUIP[" & numero & "]VOLUME[7]MSG_DISPLAY[SIMULADOR]BEEP_TECLADO[H]GER_INTELIGENTE[D]SENHA_MENU[1234]" &
+        For Each par As String In ("NR_EQUIP[" & numeroEquip & "]VOLUME[7]MSG_DISPLAY[SIMULADOR]BEEP_TECLADO[H]GER_INTELIGENTE[D]SENHA_MENU[1234]" &
             "LAYOUT_TECLADO_USB[A]LEITOR_VER_DIG[D]MODELO[" & modelo & "]LEITOR_CARTAO[B]VERSAO_PRODUTO[SIM 1.0]VERSAO_PROTOCOLO[1]" &
             "TIPO_VALIDA[F]ARMAZENA_REGISTRO[T]VALIDACAO_OFF[H]TIMEOUT_ON[3]ESPERA_OFF[5]TEMPO_PASSBACK[0]DIRECAO_PASSBACK[D]" &
             "ACESSO_USUARIO[B]ATIVA_MASTER[D]VERIF_VALIDADE[D]VERIF_HORARIO[D]GRAVACAO_CICLICA[H]IP[" & ip & "]MASC_SUBREDE[255.255.255.0]" &
@@ -85,6 +85,7 @@ Partial Public Class Terminal
         If partes.Length < 3 Then Return Nothing
         Dim cmd As String = partes(1), corpo As String = If(partes.Length > 3, partes(3), "")
         Dim resultado As String
+        Console.WriteLine("<- {0} {1}", cmd, If(corpo.Length > 100, corpo.Substring(0, 100) & "…", corpo))
         SyncLock Me
             LerArquivoBatidas()
             Dim tratador As Func(Of String, String, String) = Nothing

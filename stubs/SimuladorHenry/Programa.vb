@@ -28,6 +28,7 @@ Public Module Programa
             End Select
             i += 1
         End While
+        Console.OutputEncoding = New UTF8Encoding(False)
         Dim terminal As New Terminal(ip, porta, modelo, numero, batidas)
         If discar Is Nothing Then
             Dim ouvinte As New TcpListener(IPAddress.Parse(ip), porta)
