@@ -31,14 +31,9 @@ Public Module Programa
         Console.OutputEncoding = New UTF8Encoding(False)
         Dim terminal As New Terminal(ip, porta, modelo, numero, batidas)
         If discar Is Nothing Then
-            Dim ouvinte As New TcpListener(IPAddress.Parse(ip), porta)
-            ouvinte.Start()
+            Escutar(terminal, ip, porta)
             Console.WriteLine("Simulador Henry {0} escutando {1}:{2}", modelo, ip, porta)
-            Do
-                Dim cliente As TcpClient = ouvinte.AcceptTcpClient()
-                Dim t As New Thread(Sub() Atender(terminal, cliente)) With {.IsBackground = True}
-                t.Start()
-            Loop
+            Thread.Sleep(Timeout.Infinite)
         Else
             Dim partes As String() = discar.Split(":"c)
             Console.WriteLine("Simulador Henry {0} discando para {1}", modelo, discar)
@@ -53,6 +48,24 @@ Public Module Programa
                 Thread.Sleep(1000)
             Loop
         End If
+    End Function
+
+    ''' <summary>Escuta ip:porta numa thread de fundo e atende cada conexão em outra; devolve o ouvinte (Stop encerra).</summary>
+    Public Function Escutar(ByVal terminal As Terminal, ByVal ip As String, ByVal porta As Integer) As TcpListener
+        Dim ouvinte As New TcpListener(IPAddress.Parse(ip), porta)
+        ouvinte.Start()
+        Dim t As New Thread(Sub()
+                                Try
+                                    Do
+                                        Dim cliente As TcpClient = ouvinte.AcceptTcpClient()
+                                        Dim atendente As New Thread(Sub() Atender(terminal, cliente)) With {.IsBackground = True}
+                                        atendente.Start()
+                                    Loop
+                                Catch ex As Exception
+                                End Try
+                            End Sub) With {.IsBackground = True}
+        t.Start()
+        Return ouvinte
     End Function
 
     ''' <summary>Lê quadros do cliente até ele fechar; cada pedido recebe uma resposta num único Write.</summary>

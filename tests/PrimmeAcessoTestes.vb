@@ -1,0 +1,117 @@
+' Testes do ComunicacaoPrimmeAcesso (parte 001) contra o simulador do terminal Henry, em processo.
+Imports System.IO
+Imports System.Net.Sockets
+Imports ComunicacaoPrimmeAcesso
+Imports SimuladorHenry
+Imports Xunit
+
+Public Class PrimmeAcessoTestes
+    Implements IDisposable
+
+    Private ReadOnly _pasta As String = CriarPasta()
+    Private ReadOnly _pasta001 As String = Path.Combine(_pasta, "ComunicacaoPrimmeAcesso") & Path.DirectorySeparatorChar
+    Private ReadOnly _porta As Integer
+    Private ReadOnly _ouvinte As TcpListener
+    Private ReadOnly _sim As Terminal
+    Private ReadOnly _primme As New HenryPrimmeAcesso
+
+    ''' <summary>Pasta de produto com o exe do 001 numa subpasta, seu .cfg apontando para o simulador, e o simulador escutando.</summary>
+    Public Sub New()
+        Directory.CreateDirectory(_pasta001)
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ComunicacaoPrimmeAcesso.exe"), _pasta001 & "ComunicacaoPrimmeAcesso.exe")
+        Dim livre As New TcpListener(Net.IPAddress.Loopback, 0)
+        livre.Start() : _porta = CType(livre.LocalEndpoint, Net.IPEndPoint).Port : livre.Stop()
+        _sim = New Terminal("127.0.0.1", _porta, "PRIMMEACESSO", "1", _pasta001 & "batidas.txt")
+        _ouvinte = Programa.Escutar(_sim, "127.0.0.1", _porta)
+        File.WriteAllText(_pasta001 & "00001.cfg", _primme.RetornaStringConfigArquivo(New HenryPrimmeAcesso.sDadosConfigs With {.PortaTCP = CUShort(_porta), .DesativarICMP = True, .NumeroEquipamento = 1}))
+        Configs.AppPath = _pasta001 : Configs.Numero = "1" : Configs.IP = "127.0.0.1" : Configs.TipoComu = HenryPrimmeAcesso.TiposComunicacao.TCPIP
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _ouvinte.Stop()
+    End Sub
+
+    ''' <summary>Roda o exe do 001 como o outro programa o chama (com o display do xvfb-run) e espera ele terminar.</summary>
+    Private Function Executar(ParamArray args As String()) As Integer
+        Dim inicio As New ProcessStartInfo("mono", """" & _pasta001 & "ComunicacaoPrimmeAcesso.exe"" " & String.Join(" ", args)) With {.UseShellExecute = False, .WorkingDirectory = _pasta001}
+        inicio.EnvironmentVariables("MONO_PATH") = AppDomain.CurrentDomain.BaseDirectory
+        inicio.EnvironmentVariables("MONO_IOMAP") = "all"
+        inicio.EnvironmentVariables("LANG") = "pt_BR.UTF-8"
+        Using p As Process = Process.Start(inicio)
+            Assert.True(p.WaitForExit(120000))
+            Return p.ExitCode
+        End Using
+    End Function
+
+    Private Shared Function LinhaFuncionario(nome As String, pis As String, identificador As String) As String
+        Return nome.PadRight(50) & pis.PadRight(20) & identificador.PadRight(20) & "IN" & "".PadRight(20)
+    End Function
+
+    <Fact>
+    Public Sub ConfigRecebeEnviaStatusEMensagens()
+        Dim equip As New HenryPrimmeAcesso.stuEQUIPAMENTO With {.Config = CarregaConfig()}
+        Assert.False(_primme.RecebeConfiguracoes(equip).ErroComunicacao)
+        Dim cfg As HenryPrimmeAcesso.sDadosConfigs = _primme.RetornaConfigArquivo(equip.Config)
+        Assert.Equal("SIMULADOR", cfg.MensagemDisplay)
+        cfg.MensagemDisplay = "PORTARIA 1"
+        cfg.MensagemEntradaLinha1 = HenryPrimmeAcesso.TipoMensagensPadrao.Personalizada
+        cfg.MensagemEntradaLinha1Personalizada = "BEM VINDO"
+        equip.Config = _primme.RetornaStringConfigArquivo(cfg)
+        Assert.False(_primme.EnviaConfiguracoes(equip).ErroComunicacao)
+        Assert.False(_primme.EnviaMensagensPadrao(equip).ErroComunicacao)
+        Assert.Equal("PORTARIA 1", _sim.Configuracao("MSG_DISPLAY"))
+        Assert.Equal("D", _sim.Configuracao("CRIPTO_EN"))
+        equip.Config = CarregaConfig()
+        Assert.False(_primme.RecebeConfiguracoes(equip).ErroComunicacao)
+        Assert.False(_primme.RecebeMensagensPadrao(equip).ErroComunicacao)
+        cfg = _primme.RetornaConfigArquivo(equip.Config)
+        Assert.Equal("PORTARIA 1", cfg.MensagemDisplay)
+        Assert.Equal("BEM VINDO", cfg.MensagemEntradaLinha1Personalizada)
+        File.WriteAllText(_pasta001 & "batidas.txt", "15/12/2026 08:00:00;123;E" & vbCrLf)
+        Dim valor As String = ""
+        Assert.False(_primme.RecebeStatus(equip, HenryPrimmeAcesso.TiposStatus.QtdeRegistrosNaoColetados, valor).ErroComunicacao)
+        Assert.Equal("1", valor)
+    End Sub
+
+    <Fact>
+    Public Sub EnvAutomaticoEnviaDataFuncionariosEHorarios()
+        File.WriteAllLines(_pasta001 & "fun_sai.txt", {LinhaFuncionario("JOSE DA SILVA", "12345678901", "123"), LinhaFuncionario("SEM IDENTIFICADOR", "222", ""), LinhaFuncionario("ANA LIMA", "333", "456")})
+        File.WriteAllLines(_pasta001 & "per_sai.txt", {"0800 090 0111110", "1300 240 0111110"})
+        File.WriteAllLines(_pasta001 & "lst_sai.txt", {"001001002"})
+        _sim.DiferencaRelogio = TimeSpan.FromDays(-3)
+        Assert.Equal(0, Executar("env", "2", "1", "127.0.0.1", "data", "funcionarios", "horarios"))
+        Assert.True(Math.Abs((_sim.Relogio - Date.Now).TotalMinutes) < 1)
+        Assert.Equal({"JOSE DA SILVA", "ANA LIMA"}, _sim.Usuarios.Values.Select(Function(u) u.Nome).ToArray())
+        Assert.Equal({"123", "456"}, _sim.Cartoes.Keys.ToArray())
+        Assert.Equal({"012345678901", "000000000333"}, File.ReadAllLines(_pasta001 & "envio_ok.txt").Select(Function(l) l.Trim(ChrW(&HFEFF))).ToArray())
+        Assert.Equal(2, _sim.Periodos.Count)
+        Assert.Equal("1[08:00:00[09:30:00[23456", _sim.Periodos("1"))
+        Assert.Equal("1[[2[1}2", _sim.Horarios("1"))
+    End Sub
+
+    <Fact>
+    Public Sub RecColetaBatidasUmaVez()
+        File.WriteAllLines(_pasta001 & "batidas.txt", {"15/12/2026 08:00:00;123;E", "15/12/2026 08:05:10;456;E;30", "15/12/2026 12:00:00;123;S"})
+        Assert.Equal(0, Executar("rec", "2", "1", "127.0.0.1"))
+        Assert.Equal(0, Executar("rec", "2", "1", "127.0.0.1"))
+        Assert.Equal({"00000000000000000123 15/12/2026 08:00 001 E", "00000000000000000123 15/12/2026 12:00 001 S"}, File.ReadAllLines(_pasta001 & "registros.txt"))
+        Assert.True(_sim.Batidas.All(Function(b) b.Coletada))
+        Assert.Equal("4", RetornaValorConfig("UltimoIndiceBatidas"))
+    End Sub
+
+    <Fact>
+    Public Sub PessoaRecusadaPeloTerminalApareceNaMensagem()
+        File.WriteAllLines(_pasta001 & "fun_sai.txt", {LinhaFuncionario("ANA LIMA", "333", "456"), LinhaFuncionario("PEDRO ALVES", "444", "12A")})
+        Assert.Equal(0, Executar("env", "2", "1", "127.0.0.1", "funcionarios"))
+        Assert.Contains(": 12A - PEDRO ALVES", File.ReadAllText(_pasta001 & "Log-Prisma.txt"))
+        Assert.Equal({"456"}, _sim.Usuarios.Keys.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub SemIPNaoConecta()
+        Configs.IP = ""
+        Dim equip As New HenryPrimmeAcesso.stuEQUIPAMENTO With {.Config = CarregaConfig()}
+        Assert.Equal("IP não informado", _primme.EnviaDataHora(equip).MensagemErro)
+    End Sub
+
+End Class
