@@ -85,7 +85,8 @@ Partial Public Class Terminal
         If partes.Length < 3 Then Return Nothing
         Dim cmd As String = partes(1), corpo As String = If(partes.Length > 3, partes(3), "")
         Dim resultado As String
-        Console.WriteLine("<- {0} {1}", cmd, If(corpo.Length > 100, corpo.Substring(0, 100) & "…", corpo))
+        Dim visivel As String = If(corpo.Contains("{"), corpo.Substring(0, corpo.IndexOf("{"c) + 1) & "<template>", corpo)
+        Console.WriteLine("<- {0} {1}", cmd, If(visivel.Length > 100, visivel.Substring(0, 100) & "…", visivel))
         SyncLock Me
             LerArquivoBatidas()
             Dim tratador As Func(Of String, String, String) = Nothing
