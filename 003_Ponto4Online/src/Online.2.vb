@@ -436,7 +436,7 @@ Public Class Online
         oDados.EquipamentoId = equipId
 
         If resposta.Negado And resposta.Mensagem = " Falha processo    do servidor  " Then
-            Dim thrRECONECTAR_BANCO = New Thread(AddressOf ReconectarBancoDeDados)
+            thrRECONECTAR_BANCO = New Thread(AddressOf ReconectarBancoDeDados)
             thrRECONECTAR_BANCO.Start()
         End If
 
