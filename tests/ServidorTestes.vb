@@ -145,7 +145,7 @@ Public Class ServidorTestes
             Assert.Equal(2, emails.Length)
             Dim texto As String = File.ReadAllText(emails(0))
             Assert.Contains("To: ti@empresa.exemplo", texto)
-            Dim corpo As String = texto.Substring(texto.IndexOf(vbCrLf & vbCrLf)).Trim()
+            Dim corpo As String = texto.Trim().Split(CChar(vbLf)).Last().Trim()
             Assert.Equal("O equipamento 5 não está comunicando.", Text.Encoding.UTF8.GetString(Convert.FromBase64String(corpo)))
         Finally
             Parar()
