@@ -160,6 +160,9 @@ Public Class ServidorTestes
         Dim tentativas As Func(Of Integer) = Function() If(File.Exists(log), File.ReadAllText(log).Split({"Tentativa de reconex"}, StringSplitOptions.None).Length - 1, 0)
         Try
             File.Move(banco, banco & ".fora")
+            ' Um dedo posto sem banco não derruba o servidor (o erro vai para Log-Erros.txt).
+            PorDedo("semBanco", 1)
+            Assert.True(Esperar(Function() File.Exists(log) AndAlso File.ReadAllText(log).Contains("Banco de dados n")))
             m_canal.LiberarAcesso("123", 1)
             Assert.True(Esperar(Function() m_acessos.Count = 1))
             Assert.Equal(" Falha processo    do servidor  ", m_acessos(0).Mensagem)

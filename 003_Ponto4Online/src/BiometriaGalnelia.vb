@@ -810,7 +810,13 @@ Public Class BiometriaGalnelia
                 m_griauleCore.Extract(ie.RawImage, template)
 
                 'apresenta mensagem sobre acesso online
-                Dim threadDisplay As New Thread(Sub() ProcessarAcessoOnline(source.ToString, template))
+                Dim threadDisplay As New Thread(Sub()
+                                                    Try
+                                                        ProcessarAcessoOnline(source.ToString, template)
+                                                    Catch ex As Exception
+                                                        Log.GravaLog(ex)
+                                                    End Try
+                                                End Sub)
                 threadDisplay.Start()
 
             End If
