@@ -67,7 +67,7 @@ Public Class ServidorTestes
         Try
             Assert.Contains("Scanners conectados: Leitor1", m_canal.RetornarConfiguracaoSecBio())
             Dim captura As Task(Of BiometriaGalnelia.TemplateScanner) = Task.Run(Function() m_canal.CapturarUmaDigital(Nothing, True))
-            Thread.Sleep(2000)
+            Thread.Sleep(3000)
             PorDedo("ana1", 1)
             Dim dedo As BiometriaGalnelia.TemplateScanner = captura.Result
             Assert.False(dedo.Falha)
@@ -99,7 +99,7 @@ Public Class ServidorTestes
             Assert.Equal({False, True}, m_acessos.Select(Function(a) a.Negado))
 
             Dim espera As IAsyncResult = m_canal.BeginCapturarUmaDigital(Nothing, False, Nothing, Nothing)
-            Thread.Sleep(1500)
+            Thread.Sleep(3000)
             Dim outro As New ClienteWcfOnline
             Cliente(outro).CancelarCapturarUmaDigital()
             outro.FecharCanalComunicacaoOnline()
