@@ -244,7 +244,7 @@ Partial Public Class Comunicacao8x
 
     ''' <summary>
     ''' Envia um comando e espera a sua resposta; quadros de outro comando (eventos EV que o relógio
-    ''' manda sozinho) são descartados. resposta recebe os dados após o campo de erro.
+    ''' manda sozinho, cifrados com a chave do online) são descartados. resposta recebe os dados após o campo de erro.
     ''' </summary>
     Private Function Comando(ByVal cmd As String, ByVal dados As String, ByRef resposta As String) As ResultadoComunicacao
         If m_stream Is Nothing Then Return ResultadoComunicacao.NaoConectado
@@ -255,7 +255,13 @@ Partial Public Class Comunicacao8x
             m_stream.Write(quadro, 0, quadro.Length)
             m_stream.Flush()
             For tentativa As Integer = 1 To 20
-                Dim partes() As String = ANSI.GetString(Decifrar(LerQuadro())).Split(New Char() {"+"c}, 4)
+                Dim recebido() As Byte = LerQuadro()
+                Try
+                    recebido = Decifrar(recebido)
+                Catch ex As CryptographicException
+                    Continue For
+                End Try
+                Dim partes() As String = ANSI.GetString(recebido).Split(New Char() {"+"c}, 4)
                 If partes.Length < 3 OrElse partes(1) <> cmd Then Continue For
                 resposta = If(partes.Length > 3, partes(3), "")
                 m_erro = partes(2).TrimStart("0"c)
