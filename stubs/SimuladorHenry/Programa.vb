@@ -7,13 +7,14 @@ Imports System.Threading
 ''' <summary>
 ''' Uso: SimuladorHenry &lt;porta&gt; [--ip endereço] [--discar host:porta] [--batidas arquivo] [--modelo MODELO] [--numero N]
 ''' Sem --discar escuta a porta TCP (o programa conecta nele); com --discar é o terminal que liga para o programa (GPRS),
-''' religando a cada conexão fechada.
+''' religando a cada conexão fechada. SimuladorHenry prisma &lt;pasta&gt; simula um relógio Prisma/Primme (TerminalPrisma).
 ''' </summary>
 Public Module Programa
 
     Public ReadOnly Latin1 As Encoding = Encoding.GetEncoding(28591)
 
     Public Function Main(ByVal args As String()) As Integer
+        If args.Length = 2 AndAlso args(0) = "prisma" Then TerminalPrisma.Executar(args(1)) : Return 0
         Dim porta As Integer = 3000, ip As String = "127.0.0.1", discar As String = Nothing
         Dim batidas As String = Nothing, modelo As String = "PRIMMEACESSO", numero As String = "1"
         Dim i As Integer = 0
