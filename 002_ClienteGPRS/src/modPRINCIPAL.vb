@@ -56,7 +56,7 @@ Module modPRINCIPAL
         Try
             Operacao = CType([Enum].Parse(GetType(TipoOperacao), args(0), True), TipoOperacao)
             If Not [Enum].IsDefined(GetType(TipoOperacao), Operacao) OrElse args.Count <> RetornaQuantidadeParametros(Operacao) Then
-                Throw New ArgumentException("Quantidade de parametros invalida")
+                Throw New ArgumentException("Operacao ou quantidade de parametros invalida")
             End If
             CodigoEquipamento = TiraZerosEsquerda(args(1))
             If Operacao = TipoOperacao.Sirenes Then TempoSirene = CByte(args(2))
