@@ -1,4 +1,5 @@
 ' Testes do ComunicacaoPrimmeAcesso (parte 001) contra o simulador do terminal Henry, em processo.
+Imports System.Drawing
 Imports System.IO
 Imports System.Net.Sockets
 Imports ComunicacaoPrimmeAcesso
@@ -112,6 +113,69 @@ Public Class PrimmeAcessoTestes
         Configs.IP = ""
         Dim equip As New HenryPrimmeAcesso.stuEQUIPAMENTO With {.Config = CarregaConfig()}
         Assert.Equal("IP não informado", _primme.EnviaDataHora(equip).MensagemErro)
+    End Sub
+
+    ''' <summary>Funcionário 1 (identificador 123) com dois dedos no banco; o template do dedo 0 passa por todos os valores de byte.</summary>
+    Private Function CadastrarDigitais() As Byte()
+        Dim template(383) As Byte
+        For i As Integer = 0 To 383 : template(i) = CByte(i Mod 256) : Next
+        Consultar(_pasta, "insert into funcionarios (id, n_identificador, nome) values (1, '123', 'JOSE DA SILVA'), (2, '456', 'ANA LIMA')")
+        Consultar(_pasta, "insert into funcionarios_digitais (funcionario_id, dedo, template) values (1, 0, @p0), (1, 1, @p1)", template, template.Reverse().ToArray())
+        Return template
+    End Function
+
+    <Fact>
+    Public Sub EnvDigEDelDigLevamEApagamAsDigitaisNoTerminal()
+        Dim template As Byte() = CadastrarDigitais()
+        Assert.Equal(0, Executar("env_dig", "2", "1", "127.0.0.1", "1", "batidas"))
+        Assert.Equal({0, 1}, _sim.Digitais("123").Keys.ToArray())
+        Assert.Equal(template, Programa.Latin1.GetBytes(_sim.Digitais("123")(0)))
+        Assert.Equal(0, Executar("del_dig", "2", "1", "127.0.0.1", "1", "batidas"))
+        Assert.False(_sim.Digitais.ContainsKey("123"))
+        Assert.Equal(0, Executar("env_dig", "2", "1", "127.0.0.1", "2", "batidas"))
+        Assert.Contains("Não há digitais cadastradas para este funcionário", File.ReadAllText(_pasta001 & "Log-Prisma.txt"))
+    End Sub
+
+    <Fact>
+    Public Sub DigListaAsDigitaisDoTerminalEmPaginasAteOErro26()
+        For i As Integer = 1 To 60
+            _sim.Digitais(i.ToString()) = New SortedDictionary(Of Integer, String) From {{0, New String("x"c, 384)}}
+        Next
+        Dim equip As New HenryPrimmeAcesso.stuEQUIPAMENTO With {.Config = CarregaConfig()}
+        Assert.Equal(HenryPrimmeAcesso.ResultadoConectar.OK, _primme.Conectar(equip))
+        Dim lista As String() = Nothing
+        Assert.Equal(HenryPrimmeAcesso.ResultadosComunicacao.OK, _primme.ReceberListaDigitais(lista))
+        Assert.Equal(Enumerable.Range(1, 60).Select(Function(i) i.ToString()), lista)
+        Assert.Equal(HenryPrimmeAcesso.ResultadosComunicacao.OK, _primme.ApagarDigitais({"7"}))
+        Assert.False(_sim.Digitais.ContainsKey("7"))
+    End Sub
+
+    <Fact>
+    Public Sub CadDigRecusaAmostraFracaEDedoDiferente()
+        Dim amostras As String = _pasta001 & "scanner" & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(amostras)
+        Environment.SetEnvironmentVariable("SUPREMA_AMOSTRAS", amostras)
+        Dim tpl(383) As Byte
+        For Each amostra In {Tuple.Create("1", 0, 255, CByte(1)), Tuple.Create("2", 120, 136, CByte(1)), Tuple.Create("3", 0, 255, CByte(2))}
+            Using bmp As New Bitmap(40, 40)
+                For x As Integer = 0 To 39 : For y As Integer = 0 To 39
+                        Dim v As Integer = If((x \ 4) Mod 2 = 0, amostra.Item2, amostra.Item3)
+                        bmp.SetPixel(x, y, Color.FromArgb(v, v, v))
+                    Next : Next
+                bmp.Save(amostras & amostra.Item1 & ".bmp", Imaging.ImageFormat.Bmp)
+            End Using
+            File.WriteAllBytes(amostras & amostra.Item1 & ".tpl", Enumerable.Repeat(amostra.Item4, 384).ToArray())
+        Next
+        Try
+            Dim primeira = _primme.CapturaScannerSuprema(40, False)
+            Assert.False(primeira.Falha)
+            Assert.Equal(100, primeira.Qualidade)
+            Assert.Equal("A imagem capturada não é de boa qualidade. Por favor, tente posicionar o dedo no centro do scanner", _primme.CapturaScannerSuprema(40, False, primeira.Template).MensagemFalha)
+            Assert.Equal("Digital não é semelhante à última informada", _primme.CapturaScannerSuprema(40, False, primeira.Template).MensagemFalha)
+            Assert.Equal("Houve um erro ao capturar a digital", _primme.CapturaScannerSuprema(40, False).MensagemFalha)
+        Finally
+            Environment.SetEnvironmentVariable("SUPREMA_AMOSTRAS", Nothing)
+        End Try
     End Sub
 
 End Class
