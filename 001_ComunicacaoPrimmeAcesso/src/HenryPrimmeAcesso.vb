@@ -482,12 +482,12 @@ Partial Public Class HenryPrimmeAcesso
 
                 ' Only the first failing condition is reported. The comparison with
                 ' templateComparar runs only after the quality check passes.
-                If template.Template Is Nothing Then
-                    template.Falha = True
-                    template.MensagemFalha = Traducao.TraduzPalavra("Houve um erro ao capturar a digital", False, False)
-                ElseIf retornoScan = -351 Then
+                If retornoScan = -351 Then
                     template.Falha = True
                     template.MensagemFalha = Traducao.TraduzPalavra("O centro do dedo não foi detectado na imagem. Por favor, tente posicionar o dedo no centro do scanner", False, False)
+                ElseIf template.Template Is Nothing Then
+                    template.Falha = True
+                    template.MensagemFalha = Traducao.TraduzPalavra("Houve um erro ao capturar a digital", False, False)
                 ElseIf template.Qualidade < qualidadeMinina Then
                     template.Falha = True
                     template.MensagemFalha = Traducao.TraduzPalavra("A imagem capturada não é de boa qualidade. Por favor, tente posicionar o dedo no centro do scanner", False, False)
