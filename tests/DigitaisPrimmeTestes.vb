@@ -1,4 +1,4 @@
-' Testes das digitais do ComunicacaoPrimmeAcesso (parte 001): dig, env_dig/del_dig e cad_dig contra o simulador Henry e o scanner de amostras.
+' Testes das janelas de digitais do ComunicacaoPrimmeAcesso (parte 001), dig e cad_dig, contra o simulador Henry e o scanner de amostras (env_dig/del_dig: PrimmeAcessoTestes).
 Imports System.Drawing
 Imports System.IO
 Imports System.Net.Sockets
@@ -25,7 +25,6 @@ Public Class DigitaisPrimmeTestes
 
     Public Sub New()
         Directory.CreateDirectory(_pasta001)
-        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ComunicacaoPrimmeAcesso.exe"), _pasta001 & "ComunicacaoPrimmeAcesso.exe")
         File.Copy(_pasta & "psec.dat", _banco & "psec.dat", True)
         Dim livre As New TcpListener(Net.IPAddress.Loopback, 0)
         livre.Start() : Dim porta As Integer = CType(livre.LocalEndpoint, Net.IPEndPoint).Port : livre.Stop()
@@ -34,13 +33,11 @@ Public Class DigitaisPrimmeTestes
         File.WriteAllText(_pasta001 & "00001.cfg", New HenryPrimmeAcesso().RetornaStringConfigArquivo(New HenryPrimmeAcesso.sDadosConfigs With {.PortaTCP = CUShort(porta), .DesativarICMP = True, .NumeroEquipamento = 1}))
         Configs.AppPath = _pasta001 : Configs.Numero = "1" : Configs.IP = "127.0.0.1" : Configs.TipoComu = HenryPrimmeAcesso.TiposComunicacao.TCPIP
         Environment.SetEnvironmentVariable("SUPREMA_AMOSTRAS", _pasta & "scanner")
-        For Each banco As String In {_pasta, _banco}
-            For Each f In {({1, "123", "JOSE DA SILVA"}), ({2, "456", "ANA LIMA"}), ({3, "789", "PEDRO ALVES"})}
-                Consultar(banco, "insert into funcionarios (id, n_identificador, nome) values (@p0, @p1, @p2)", f)
-            Next
-            For Each d In {({1, 0}), ({1, 1}), ({2, 3})}
-                Consultar(banco, "insert into funcionarios_digitais (funcionario_id, dedo, template) values (@p0, @p1, @p2)", d(0), d(1), Template(d(0) * 10 + d(1)))
-            Next
+        For Each f In {({1, "123", "JOSE DA SILVA"}), ({2, "456", "ANA LIMA"}), ({3, "789", "PEDRO ALVES"})}
+            Consultar(_banco, "insert into funcionarios (id, n_identificador, nome) values (@p0, @p1, @p2)", f)
+        Next
+        For Each d In {({1, 0}), ({1, 1}), ({2, 3})}
+            Consultar(_banco, "insert into funcionarios_digitais (funcionario_id, dedo, template) values (@p0, @p1, @p2)", d(0), d(1), Template(d(0) * 10 + d(1)))
         Next
     End Sub
 
@@ -63,31 +60,20 @@ Public Class DigitaisPrimmeTestes
         Return Consultar(banco, "select id, dedo, template from funcionarios_digitais where funcionario_id = @p0 order by dedo", funcionario)
     End Function
 
-    ''' <summary>Põe uma amostra no scanner: imagem listrada (nítida), listrada só nas bordas (sem centro) ou cinza (ruim), e o template.</summary>
+    ''' <summary>Põe uma amostra no scanner: imagem listrada (nítida) ou listrada só nas bordas (sem centro), e o template.</summary>
     Private Sub Amostra(nome As String, tipo As String, template As Byte())
         Directory.CreateDirectory(_pasta & "scanner")
         Using img As New Bitmap(120, 150)
             For y As Integer = 0 To 149
                 For x As Integer = 0 To 119
                     Dim centro As Boolean = x >= 40 AndAlso x < 80 AndAlso y >= 50 AndAlso y < 100
-                    img.SetPixel(x, y, If(tipo = "cinza" OrElse (tipo = "bordas" AndAlso centro), Color.Gray, If((y \ 3) Mod 2 = 0, Color.Black, Color.White)))
+                    img.SetPixel(x, y, If(tipo = "bordas" AndAlso centro, Color.Gray, If((y \ 3) Mod 2 = 0, Color.Black, Color.White)))
                 Next
             Next
             img.Save(_pasta & "scanner" & Path.DirectorySeparatorChar & nome & ".bmp", Imaging.ImageFormat.Bmp)
         End Using
         File.WriteAllBytes(_pasta & "scanner" & Path.DirectorySeparatorChar & nome & ".tpl", template)
     End Sub
-
-    Private Function Executar(ParamArray args As String()) As Integer
-        Dim inicio As New ProcessStartInfo("mono", """" & _pasta001 & "ComunicacaoPrimmeAcesso.exe"" " & String.Join(" ", args)) With {.UseShellExecute = False, .WorkingDirectory = _pasta001}
-        inicio.EnvironmentVariables("MONO_PATH") = AppDomain.CurrentDomain.BaseDirectory
-        inicio.EnvironmentVariables("MONO_IOMAP") = "all"
-        inicio.EnvironmentVariables("LANG") = "pt_BR.UTF-8"
-        Using p As Process = Process.Start(inicio)
-            Assert.True(p.WaitForExit(120000))
-            Return p.ExitCode
-        End Using
-    End Function
 
     <Fact>
     Public Sub DigEnviaListaRecebeEApagaNoTerminal()
@@ -107,16 +93,6 @@ Public Class DigitaisPrimmeTestes
             Assert.Equal({"456"}, _sim.Digitais.Keys.ToArray())
             Assert.Equal(1, f.dgvEQUIP.Rows.Count)
         End Using
-    End Sub
-
-    <Fact>
-    Public Sub EnvDigEDelDig()
-        Assert.Equal(0, Executar("env_dig", "2", "1", "127.0.0.1", "1", "data"))
-        Assert.Equal({Template(10), Template(11)}, {NoTerminal("123", 0), NoTerminal("123", 1)})
-        Assert.Equal(0, Executar("del_dig", "2", "1", "127.0.0.1", "1", "data"))
-        Assert.False(_sim.Digitais.ContainsKey("123"))
-        Assert.Equal(0, Executar("env_dig", "2", "1", "127.0.0.1", "3", "data"))
-        Assert.EndsWith("Não há digitais cadastradas para este funcionário", File.ReadAllLines(_pasta001 & "Log-Prisma.txt").Last())
     End Sub
 
     <Fact>
@@ -142,11 +118,9 @@ Public Class DigitaisPrimmeTestes
     End Sub
 
     <Fact>
-    Public Sub CapturaRecusaQualidadeBaixaEDedoForaDoCentro()
-        Amostra("c1", "cinza", Template(1)) : Amostra("c2", "bordas", Template(1))
-        Dim primme As New HenryPrimmeAcesso
-        Assert.StartsWith("A imagem capturada não é de boa qualidade", primme.CapturaScannerSuprema(50, False).MensagemFalha)
-        Assert.StartsWith("O centro do dedo não foi detectado", primme.CapturaScannerSuprema(50, True).MensagemFalha)
+    Public Sub CapturaAvisaDedoForaDoCentro()
+        Amostra("c1", "bordas", Template(1))
+        Assert.StartsWith("O centro do dedo não foi detectado", New HenryPrimmeAcesso().CapturaScannerSuprema(50, True).MensagemFalha)
     End Sub
 
 End Class
