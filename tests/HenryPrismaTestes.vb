@@ -13,7 +13,7 @@ Public Class HenryPrismaAmbiente
     Public ReadOnly Pasta As String = CriarPasta()
     Public ReadOnly Relogio18 As String = NovoRelogio("Porta=3018", "0000000013150120260800012345678901")
     Public ReadOnly Relogio26 As String = NovoRelogio("Porta=3026" & vbLf & "ModoTcp=1" & vbLf & "Usuario=admin" & vbLf & "Senha=1234", "0000000013150120260801012345678901")
-    Public ReadOnly Servidor As Online
+    Public Servidor As Online
     Public ReadOnly Cliente As New ClienteWcfOnline
     ''' <summary>Um canal só para a classe: no Mono, abrir outro logo depois de fechar um às vezes fica esperando o servidor.</summary>
     Public Canal As IServidorComunicacao
@@ -29,7 +29,10 @@ Public Class HenryPrismaAmbiente
             Dim t As New Threading.Thread(Sub() SimuladorHenry.TerminalPrisma.Executar(relogio)) With {.IsBackground = True}
             t.Start()
         Next
-        Servidor = IniciarServidor(Pasta)
+        ' numa thread à parte: no Mono o ServiceHost.Open deixa uma transação ambiente na thread que o abre
+        Dim inicio As New Threading.Thread(Sub() Servidor = IniciarServidor(Pasta))
+        inicio.Start()
+        inicio.Join()
         Canal = Produto.Cliente(Cliente)
     End Sub
 
