@@ -155,7 +155,7 @@ Public Class ServidorTestes
 
     <Fact>
     Public Sub ReconectaAoBancoQuandoEleVolta()
-        Iniciar()
+        Iniciar("OnlineGravarNegados", "TRUE")
         Dim banco As String = m_pasta & "psec.dat", log As String = m_pasta & "Log-Erros.txt"
         Dim tentativas As Func(Of Integer) = Function() If(File.Exists(log), File.ReadAllText(log).Split({"Tentativa de reconex"}, StringSplitOptions.None).Length - 1, 0)
         Try
@@ -174,6 +174,8 @@ Public Class ServidorTestes
             m_canal.LiberarAcesso("123", 1)
             Assert.True(Esperar(Function() Batidas(1) = 1))
             Assert.False(m_acessos(1).Negado)
+            ' o acesso negado durante a falta do banco fica guardado e é gravado uma vez quando ele volta
+            Assert.True(Esperar(Function() Consultar(m_pasta, "select id from acessos_negados where n_identificador = '123'").Rows.Count = 1))
         Finally
             Parar()
         End Try

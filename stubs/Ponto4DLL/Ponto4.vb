@@ -56,7 +56,9 @@ Public Class clsP4_PRINCIPAL
                 mensagem = Linha(matricula.Trim()) & Linha("Nao cadastrado")
                 Return False
             End If
-            Dim nome As String = conn.RetornaTabela("select nome from funcionarios where id = " & id, 0).Rows(0)(0).ToString()
+            conn.PreparaSelectComando("select nome from funcionarios where id = @id")
+            conn.Insere_Parametro("@id", id, TiposCampos.Int)
+            Dim nome As String = conn.RetornaSelectComando().Rows(0)(0).ToString()
             mensagem = Linha(nome) & Linha(If(saida, "Saida liberada", "Entrada liberada"))
             Return True
         Catch ex As Exception
@@ -145,20 +147,25 @@ Public Class AcessosNegados
         End SyncLock
     End Sub
 
+    ''' <summary>Stores the denied accesses; when the database fails, those not yet stored stay for the next call and nothing is raised.</summary>
     Public Sub SalvarAcessos()
         SyncLock _acessos
-            Dim conn As IDBConnection = Conexao()
-            For Each a In _acessos
-                conn.Inicia_Insert("acessos_negados")
-                conn.Insere_Campo("n_identificador", CStr(a(0)).Trim(), TiposCampos.Texto)
-                conn.Insere_Campo("data", a(1), TiposCampos.Data)
-                conn.Insere_Campo("hora", a(2), TiposCampos.Texto)
-                conn.Insere_Campo("mensagem", CStr(a(3)).Trim(), TiposCampos.Texto)
-                conn.Insere_Campo("equipamento_id", a(4), TiposCampos.Int)
-                conn.Insere_Campo("saida", a(5), TiposCampos.Boolean)
-                conn.Atualiza()
-            Next
-            _acessos.Clear()
+            Try
+                Dim conn As IDBConnection = Conexao()
+                Do While _acessos.Count > 0
+                    Dim a As Object() = _acessos(0)
+                    conn.Inicia_Insert("acessos_negados")
+                    conn.Insere_Campo("n_identificador", CStr(a(0)).Trim(), TiposCampos.Texto)
+                    conn.Insere_Campo("data", a(1), TiposCampos.Data)
+                    conn.Insere_Campo("hora", a(2), TiposCampos.Texto)
+                    conn.Insere_Campo("mensagem", CStr(a(3)).Trim(), TiposCampos.Texto)
+                    conn.Insere_Campo("equipamento_id", a(4), TiposCampos.Int)
+                    conn.Insere_Campo("saida", a(5), TiposCampos.Boolean)
+                    conn.Atualiza()
+                    _acessos.RemoveAt(0)
+                Loop
+            Catch ex As Exception
+            End Try
         End SyncLock
     End Sub
 
