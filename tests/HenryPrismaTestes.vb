@@ -88,6 +88,23 @@ Public Class HenryPrismaTestes
         Dim recebidos As String = File.ReadAllText(Directory.GetFiles(amb.Pasta & "Recebidos")(0))
         Assert.Contains("0000000023150120261201012345678901", recebidos)
         Assert.Contains("UltimoNSR=2", File.ReadAllText(amb.Pasta & "Prisma/00018.cfg"))
+        ' uma batida feita durante uma sessão de comandos chega depois dela, uma vez só, e a seguinte também
+        For Each codigo As String In {"18", "26"}
+            Dim afd As String = Path.Combine(If(codigo = "18", amb.Relogio18, amb.Relogio26), "afd.txt")
+            Dim status As String = Nothing
+            Sessao(codigo, "1234", Sub(c)
+                                       File.AppendAllText(afd, "00000001031501202613" & codigo & "012345678901" & vbCrLf)
+                                       Threading.Thread.Sleep(1000)
+                                       Assert.Equal(ResultadoComunicacao.Ok, c.ReceberStatus(codigo, TipoStatus.QtdeUsuarios, status))
+                                   End Sub)
+            File.AppendAllText(afd, "00000001131501202614" & codigo & "012345678901" & vbCrLf)
+        Next
+        Assert.True(Esperar(Function() Consultar(amb.Pasta, "select * from batidas where hora in ('13:18', '13:26', '14:18', '14:26')").Rows.Count = 4, 30))
+        Threading.Thread.Sleep(1000)
+        recebidos = String.Concat(Directory.GetFiles(amb.Pasta & "Recebidos").Select(Function(f) File.ReadAllText(f)))
+        For Each linha As String In {"1318", "1326", "1418", "1426"}
+            Assert.Single(recebidos.Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries).Where(Function(l) l.Contains("15012026" & linha)))
+        Next
     End Sub
 
     <Fact>

@@ -244,7 +244,8 @@ Partial Public Class Comunicacao8x
 
     ''' <summary>
     ''' Envia um comando e espera a sua resposta; quadros de outro comando (eventos EV que o relógio
-    ''' manda sozinho, cifrados com a chave do online) são descartados. resposta recebe os dados após o campo de erro.
+    ''' manda sozinho, cifrados com a chave do online) voltam ao relógio, que os manda de novo ao online
+    ''' depois da sessão. resposta recebe os dados após o campo de erro.
     ''' </summary>
     Private Function Comando(ByVal cmd As String, ByVal dados As String, ByRef resposta As String) As ResultadoComunicacao
         If m_stream Is Nothing Then Return ResultadoComunicacao.NaoConectado
@@ -256,13 +257,16 @@ Partial Public Class Comunicacao8x
             m_stream.Flush()
             For tentativa As Integer = 1 To 20
                 Dim recebido() As Byte = LerQuadro()
+                Dim partes() As String = {}
                 Try
-                    recebido = Decifrar(recebido)
+                    partes = ANSI.GetString(Decifrar(recebido)).Split(New Char() {"+"c}, 4)
                 Catch ex As CryptographicException
-                    Continue For
                 End Try
-                Dim partes() As String = ANSI.GetString(recebido).Split(New Char() {"+"c}, 4)
-                If partes.Length < 3 OrElse partes(1) <> cmd Then Continue For
+                If partes.Length < 3 OrElse partes(1) <> cmd Then
+                    Dim devolvido() As Byte = Quadro8x(recebido)
+                    m_stream.Write(devolvido, 0, devolvido.Length)
+                    Continue For
+                End If
                 resposta = If(partes.Length > 3, partes(3), "")
                 m_erro = partes(2).TrimStart("0"c)
                 If m_erro = "" Then Return ResultadoComunicacao.Ok

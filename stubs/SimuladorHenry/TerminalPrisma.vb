@@ -23,6 +23,8 @@ Public Class TerminalPrisma
     Private stream As NetworkStream
     Private chaves As New List(Of Byte())
     Private linhasVistas As Integer
+    ''' <summary>Eventos que uma sessão de comandos leu no lugar do online e devolveu: vão de novo.</summary>
+    Private ReadOnly devolvidos As New List(Of String)
 
     Public Shared Sub Executar(ByVal pasta As String)
         Dim terminal As New TerminalPrisma(pasta)
@@ -142,6 +144,12 @@ Public Class TerminalPrisma
         Dim cmd As String = partes(1)
         Dim corpo As String = If(partes.Length > 3, partes(3), "")
         Log("<- " & If(chave Is Nothing, "", "[AES] ") & texto)
+        If cmd = "EV" Then
+            SyncLock devolvidos
+                devolvidos.Add(corpo.Substring(3))
+            End SyncLock
+            Return
+        End If
         Dim erro As Integer = 0
         Dim resposta As String
         If chave Is Nothing AndAlso cmd <> "RA" AndAlso cmd <> "EA" AndAlso Config("Usuario", "") <> "" Then
@@ -220,19 +228,25 @@ Public Class TerminalPrisma
     End Function
 
     ''' <summary>
-    ''' Olha afd.txt a cada 200 ms; cada marcação nova vai ao servidor conectado num quadro EV, cifrado com a
-    ''' chave do primeiro login da conexão (o do online; uma sessão de configuração faz o seu depois).
+    ''' Olha afd.txt a cada 200 ms; cada marcação nova (e cada evento devolvido) vai ao servidor conectado num
+    ''' quadro EV, cifrado com a chave do primeiro login da conexão (o do online; uma sessão de configuração faz o seu depois).
     ''' </summary>
     Private Sub VigiarAfd()
         Do
             Thread.Sleep(200)
             Try
                 Dim linhas As List(Of String) = LinhasAfd()
-                For i As Integer = linhasVistas To linhas.Count - 1
-                    If linhas(i).Length >= 34 AndAlso linhas(i)(9) = "3"c AndAlso stream IsNot Nothing Then
+                Dim eventos As New List(Of String)
+                SyncLock devolvidos
+                    eventos.AddRange(devolvidos)
+                    devolvidos.Clear()
+                End SyncLock
+                eventos.AddRange(linhas.Skip(linhasVistas))
+                For Each linha As String In eventos
+                    If linha.Length >= 34 AndAlso linha(9) = "3"c AndAlso stream IsNot Nothing Then
                         Dim chave() As Byte = If(chaves.Count > 0, chaves(0), Nothing)
-                        Log("-> evento " & linhas(i))
-                        Enviar(ANSI.GetBytes("01+EV+000+EV" & If(chave Is Nothing, "]", "[") & linhas(i)), chave)
+                        Log("-> evento " & linha)
+                        Enviar(ANSI.GetBytes("01+EV+000+EV" & If(chave Is Nothing, "]", "[") & linha), chave)
                     End If
                 Next
                 linhasVistas = linhas.Count
