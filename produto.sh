@@ -7,13 +7,16 @@
 set -e
 raiz=$(cd "$(dirname "$0")" && pwd)
 destino=$(mkdir -p "${1:-$raiz/produto}" && cd "${1:-$raiz/produto}" && pwd)
-cp -r "$raiz"/003_Ponto4Online/src/bin/Debug/. "$destino"/
+# o ClienteGPRS traz uma cópia do servidor: o do 003 vai por último e fica
 [ -d "$raiz"/002_ClienteGPRS/src/bin/Debug ] && cp -r "$raiz"/002_ClienteGPRS/src/bin/Debug/. "$destino"/
+cp -r "$raiz"/003_Ponto4Online/src/bin/Debug/. "$destino"/
 if [ -d "$raiz"/001_ComunicacaoPrimmeAcesso/src/bin/Debug ]; then
     mkdir -p "$destino"/ComunicacaoPrimmeAcesso
     cp -r "$raiz"/001_ComunicacaoPrimmeAcesso/src/bin/Debug/. "$destino"/ComunicacaoPrimmeAcesso/
 fi
 [ -f "$destino"/psec.dat ] || sqlite3 "$destino"/psec.dat < "$raiz"/003_Ponto4Online/src/psec.sql
-echo 'Microsoft.Win32.Registry.SetValue(@"HKEY_USERS\.DEFAULT\Control Panel\International", "sShortDate", "dd/MM/yyyy");' > /tmp/registro-produto.cs
-csharp /tmp/registro-produto.cs
+registro=$(mktemp --suffix=.cs)
+echo 'Microsoft.Win32.Registry.SetValue(@"HKEY_USERS\.DEFAULT\Control Panel\International", "sShortDate", "dd/MM/yyyy");' > "$registro"
+csharp "$registro"
+rm -f "$registro"
 echo "Pasta do produto: $destino"

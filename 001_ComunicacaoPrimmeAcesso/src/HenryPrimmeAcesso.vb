@@ -474,7 +474,7 @@ Partial Public Class HenryPrimmeAcesso
                         mHamSuprema.GetCaptureImageBuffer(ImageBuffer, bufferLen)
                         template.Imagem = ImageBuffer
                     Else
-                        ' Clearing the template makes the first check below report the extraction
+                        ' Clearing the template makes the second check below report the extraction
                         ' failure.
                         template.Template = Nothing
                     End If

@@ -265,7 +265,7 @@ Public Class Comunicacao
     End Function
 
     Public Function ApagarDigitais(ByVal lista As IEnumerable(Of String)) As RetornoComunicacao
-        Return Executar(Function() Relogio.Digitais.RemoveAll(Function(d) lista.Contains(d.Key)) & " digitais apagadas")
+        Return Executar(Function() Relogio.Digitais.RemoveAll(Function(d) lista Is Nothing OrElse lista.Contains(d.Key)) & " digitais apagadas")
     End Function
 
     Public Function ApagarDigitais() As RetornoComunicacao

@@ -10,11 +10,7 @@ Namespace HenryPrismaPrimme
     Public Class HenryPrismaPrimmeProtocolo
 
         Public Enum TiposStatus As Byte
-            QuantidadeDigitais = 0
-            QuantidadeUsuarios = 1
             QuantidadeRegistrosTotais = 2
-            QuantidadeRegistrosNaoColetados = 3
-            QuantidadeCartoes = 4
         End Enum
 
         Private Const INDICE_MENSAGEM As String = "01"
@@ -79,14 +75,9 @@ Namespace HenryPrismaPrimme
             Return "N]" & quantidade & "]" & nsr
         End Function
 
+        ''' <summary>RQ da quantidade de registros totais: "R".</summary>
         Public Function RetornarDadosBufferReceberStatus(ByVal status As TiposStatus) As String
-            Select Case status
-                Case TiposStatus.QuantidadeDigitais : Return "D"
-                Case TiposStatus.QuantidadeUsuarios : Return "U"
-                Case TiposStatus.QuantidadeRegistrosNaoColetados : Return "RNC"
-                Case TiposStatus.QuantidadeCartoes : Return "C"
-                Case Else : Return "R"
-            End Select
+            Return "R"
         End Function
 
         ''' <summary>
