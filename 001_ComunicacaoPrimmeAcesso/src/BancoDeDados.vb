@@ -125,7 +125,10 @@ Public Class BancoDeDados
         Dim Resultado As String = ""
 
         ' The name is upper-cased and quotes are doubled, so the match ignores case.
-        Tabela = RetornaConexao.RetornaTabela("select valor from configs where ucase(nome) = '" & nome.ToUpper.Replace("'", "''") & "'", 0)
+        Dim Conexao As IDBConnection = RetornaConexao()
+        Dim FuncaoMaiuscula As String = "upper"
+        If TypeOf Conexao Is clsACCESS Then FuncaoMaiuscula = "ucase"
+        Tabela = Conexao.RetornaTabela("select valor from configs where " & FuncaoMaiuscula & "(nome) = '" & nome.ToUpper.Replace("'", "''") & "'", 0)
 
         ' A missing row or a NULL valor returns "".
         If Tabela.Rows.Count > 0 AndAlso IsDBNull(Tabela.Rows(0).Item(0)) = False Then
