@@ -150,7 +150,7 @@ Partial Public Class HenryPrimmeAcesso
                         ' ARGOS can repeat entries across blocks, so numbers already collected are
                         ' blanked and skipped.
                         If ModeloEquipamento = TiposModelo.ARGOS Then
-                            If ArrayTemp.Contains(teste) Then
+                            If ArrayTemp.Contains(TiraZerosEsquerda(RetornoMatriculas(I))) Then
                                 teste = ""
                             End If
                         End If
