@@ -358,7 +358,7 @@ Partial Public Class HenryPrimmeAcesso
                 retorno = RecebeStatusInterno(False, New stuEQUIPAMENTO, TiposStatus.QtdeRegistrosNaoColetados, valor)
                 If retorno.ErroComunicacao Then
                     retorno.MensagemErro = RetornaMensagemErro(ResultadosComunicacao.ErroConexao)
-                    Return retorno
+                    Exit Try
                 End If
                 If valor = "0" Then
                     Exit Try
