@@ -281,6 +281,7 @@ Gera_indice:
                 result.MensagemErro = Traducao.TraduzPalavra("Houve um erro inesperado", False, False) & " " & ex.Message
             End Try
 
+FimEnvio:
             Desconectar()
         Else
             result.ErroComunicacao = True
@@ -289,7 +290,6 @@ Gera_indice:
 
 ' Also reached on connect failure and after errors, so envio_ok.txt is always rewritten, possibly
 ' empty.
-FimEnvio:
         SalvarEnvioOK(listaPisEnvioOK)
 
         Return result
