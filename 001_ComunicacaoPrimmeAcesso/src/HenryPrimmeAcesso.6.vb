@@ -245,7 +245,7 @@ Partial Public Class HenryPrimmeAcesso
 
                         '   O campo número do relógio usado pelo aplicativo ORG
                         '   É o código do periférico que gerou o registro
-                        If (CByte(campos(6)) = 0) Then
+                        If tam_campos < 7 OrElse (CByte(campos(6)) = 0) Then
                             stuReg.TipoPeriferico = TiposPerifericos.NaoInformado
 
                         ElseIf (CByte(campos(6)) = 1) Or (CByte(campos(6)) = 6) Then
@@ -632,8 +632,8 @@ Partial Public Class HenryPrimmeAcesso
         End If
 
         ' Every entry other than "0" is a failure. An empty reply splits into a single empty
-        ' entry, so it also counts as a failure, but it lists no names because every string
-        ' contains the empty string.
+        ' entry, so it also counts as a failure, but it lists no names because the empty entry
+        ' is treated as already listed.
         If resp.Exists(Function(x) x <> "0") Then
             ret.ErroComunicacao = True
             '   Houve erro
@@ -642,6 +642,7 @@ Partial Public Class HenryPrimmeAcesso
 
             Dim aux As Integer = 0
             Dim auxStr As String = ""
+            Dim indicesVistos As New List(Of String) From {""}
 
             ' Each non-zero entry is a 1-based position in the pessoas array. For example, the
             ' reply "0]2]0" names the Notificacao of the second person sent. At most
@@ -649,7 +650,8 @@ Partial Public Class HenryPrimmeAcesso
             resp.ForEach(Sub(i)
                              If aux < pessoas.Length Then
                                  'Alterado para somar 1 e mostrar o id do acesso que deu erro
-                                 If i <> "0" AndAlso (Not auxStr.Contains(i)) Then
+                                 If i <> "0" AndAlso (Not indicesVistos.Contains(i)) Then
+                                     indicesVistos.Add(i)
                                      If aux = 0 Then
                                          auxStr = pessoas(CInt(i) - 1).Notificacao
                                          aux = aux + 1
