@@ -618,7 +618,7 @@ Partial Public Class HenryPrimmeAcesso
                     HoraFimEmMinutos = (CDbl(PeriodoMontagem.Substring(0, 2)) * 60) + CDbl(PeriodoMontagem.Substring(2, 2))
                     HoraFimEmMinutos += CInt(PeriodoMontagem.Substring(5, 3))
 
-                    HoraFim = HoraFimEmMinutos \ 60
+                    HoraFim = (HoraFimEmMinutos \ 60) Mod 24
 
                     ' An end past midnight wraps, e.g. 23:30 plus 60 minutes gives 1470 minutes,
                     ' which is 00:30.
