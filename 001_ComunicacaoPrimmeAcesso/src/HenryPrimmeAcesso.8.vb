@@ -51,6 +51,7 @@ Partial Public Class HenryPrimmeAcesso
         If SendData(bComu.ToArray()) = False Then
             Retorno.ErroComunicacao = True
             Retorno.MensagemErro = RetornaMensagemErro(ResultadosComunicacao.FalhaAoEnviarDados)
+            If forcarConexao Then Desconectar()
             Return Retorno
         Else
             If modPRINCIPAL.Configs.TipoComu = TiposComunicacao.GPRS Then
@@ -62,6 +63,7 @@ Partial Public Class HenryPrimmeAcesso
 
         If _salvarEmArquivo Then
             Retorno.ErroComunicacao = False
+            If forcarConexao Then Desconectar()
             Return Retorno
         End If
 
@@ -71,6 +73,7 @@ Partial Public Class HenryPrimmeAcesso
             If dResposta.Erro Then
                 Retorno.ErroComunicacao = True
                 Retorno.MensagemErro = RetornaMensagemErro(ResultadosComunicacao.FalhaAoReceberDados)
+                If forcarConexao Then Desconectar()
                 Return Retorno
             ElseIf Chr(dResposta.BufferComu(0)) & Chr(dResposta.BufferComu(1)) = PC_INDICE_MSG_SECULLUM Then
                 Exit Do
@@ -84,6 +87,7 @@ Partial Public Class HenryPrimmeAcesso
         If resultado <> ResultadosComunicacao.OK Then
             Retorno.ErroComunicacao = True
             Retorno.MensagemErro = RetornaMensagemErro(resultado)
+            If forcarConexao Then Desconectar()
             Return Retorno
         End If
         If Not Retorno.ErroComunicacao Then
@@ -522,6 +526,8 @@ Partial Public Class HenryPrimmeAcesso
                         ConfigLeitor.Configuracao = ConfiguracoesLeitores.BarrasWiegandEMifare
                     Case "I"
                         ConfigLeitor.Configuracao = ConfiguracoesLeitores.WigandMifare
+                    Case "R"
+                        ConfigLeitor.Configuracao = ConfiguracoesLeitores.BarrasMifare
                     Case "F"
                         ConfigLeitor.Configuracao = ConfiguracoesLeitores.Mifare
                 End Select
