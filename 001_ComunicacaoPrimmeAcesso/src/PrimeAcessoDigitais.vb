@@ -95,7 +95,7 @@ Public Class PrimeAcessoDigitais
     ''' Refuses a second template for the same finger of the same employee with DigitalJaExiste, and
     ''' writes nothing in that case.
     ''' </summary>
-    Public Function IncluirDigital(DadosDigital As stDigital) As ResultadoGravacaoDigital
+    Public Function IncluirDigital(ByRef DadosDigital As stDigital) As ResultadoGravacaoDigital
 
         Try
 
