@@ -134,7 +134,7 @@ Partial Public Class frmCONFIG_PRIMMEACESSO
         ' An empty index is accepted. Otherwise it must be numeric and not negative.
         If txtULTIMOINDICE.Text <> String.Empty Then
 
-            If Not IsNumeric(txtULTIMOINDICE.Text) OrElse CLng(txtULTIMOINDICE.Text) < 0 Then
+            If Not IsNumeric(txtULTIMOINDICE.Text) OrElse CDbl(txtULTIMOINDICE.Text) < 0 OrElse CDbl(txtULTIMOINDICE.Text) > Long.MaxValue Then
 
                 MsgBox(Traducao.TraduzPalavra("Último índice inválido"), MsgBoxStyle.Exclamation)
 
@@ -498,6 +498,8 @@ Partial Public Class frmCONFIG_PRIMMEACESSO
 
         Dim thre As Threading.Thread = New Threading.Thread(AddressOf ReceberStatus)
 
+        dgvGRADE.DataSource = Nothing
+
         thre.Start()
 
         While thre.IsAlive
@@ -506,6 +508,8 @@ Partial Public Class frmCONFIG_PRIMMEACESSO
             Threading.Thread.Sleep(50)
 
         End While
+
+        If dgvGRADE.DataSource Is Nothing Then AtualizaGradeStatus()
 
         HabilitaCampos(True)
     End Sub
