@@ -306,6 +306,7 @@ Public Class frmDIGITAIS
                                                         End If
 
                                                     Catch ex As Exception
+                                                        Mensagem(ex.Message, MsgBoxStyle.Critical)
 
                                                     End Try
                                                 End Sub
