@@ -117,7 +117,7 @@ Public Class frmENVIA_DIGITAL
                                              End If
 
                                          Catch ex As Exception
-
+                                             Mensagem(ex.Message, MsgBoxStyle.Critical)
                                          End Try
 
                                      End Sub)
