@@ -159,6 +159,12 @@ Public Class frmFUNCIONARIO_DIGITAIS
         If _templates.Count = 0 Then
             LimparDigitais()
         Else
+            _melhorTemplate = _templates(0)
+            For Each t As HenryPrimmeAcesso.TemplateScanner In _templates
+                If _melhorTemplate.Qualidade <= t.Qualidade Then
+                    _melhorTemplate = t
+                End If
+            Next
             ListaDigitais()
         End If
     End Sub
