@@ -76,7 +76,7 @@ Public Class frmREJEITADAS
             Dim linhas As Integer
 
             Try
-                Dim arquivo As New StreamWriter(fileDialog.FileName)
+                Using arquivo As New StreamWriter(fileDialog.FileName)
 
                 With dtREJEITADOS
                     linhas = .Rows.Count - 1
@@ -96,8 +96,11 @@ Public Class frmREJEITADAS
                 End With
                 arquivo.Close()
                 arquivo.Dispose()
+                End Using
 
             Catch ex As Exception
+
+                MsgBox(ex.Message, MsgBoxStyle.Critical)
 
             End Try
 
