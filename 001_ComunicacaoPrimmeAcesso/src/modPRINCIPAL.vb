@@ -126,8 +126,11 @@ Module modPRINCIPAL
         xArrASCSemAcento(7) = "C"c
         xArrASCComAcento(8) = "É"c
         xArrASCSemAcento(8) = "E"c
+        xArrASCComAcento(9) = "Ê"c
         xArrASCSemAcento(9) = "E"c
+        xArrASCComAcento(10) = "Ë"c
         xArrASCSemAcento(10) = "E"c
+        xArrASCComAcento(11) = "Î"c
         xArrASCSemAcento(11) = "I"c
         xArrASCComAcento(12) = "Ó"c
         xArrASCSemAcento(12) = "O"c
@@ -208,7 +211,7 @@ Module modPRINCIPAL
         TripleDes.Mode = System.Security.Cryptography.CipherMode.ECB
         Dim Encrypt As System.Security.Cryptography.ICryptoTransform = TripleDes.CreateEncryptor
         Dim objTI As New System.Text.ASCIIEncoding
-        Dim buffer As Byte() = System.Text.ASCIIEncoding.ASCII.GetBytes(xDATA)
+        Dim buffer As Byte() = System.Text.Encoding.UTF8.GetBytes(xDATA)
         Return Convert.ToBase64String(Encrypt.TransformFinalBlock(buffer, 0, buffer.Length))
     End Function
 
@@ -221,7 +224,7 @@ Module modPRINCIPAL
         TripleDes.Mode = System.Security.Cryptography.CipherMode.ECB
         Dim Decrypt As System.Security.Cryptography.ICryptoTransform = TripleDes.CreateDecryptor()
         Dim buffer As Byte() = Convert.FromBase64String(xDATA)
-        Return System.Text.ASCIIEncoding.ASCII.GetString(Decrypt.TransformFinalBlock(buffer, 0, buffer.Length))
+        Return System.Text.Encoding.UTF8.GetString(Decrypt.TransformFinalBlock(buffer, 0, buffer.Length))
     End Function
 
     Public Function RetornaMensagemResultadoConectar(ByVal resultado As ResultadoConectar) As String
@@ -302,6 +305,8 @@ Module modPRINCIPAL
                     Else
                         valor.AppendLine(linha)
                     End If
+                Else
+                    valor.AppendLine(linha)
                 End If
             End While
             oSR.Close()
@@ -443,7 +448,7 @@ Module modPRINCIPAL
         Dim strResultSoma As String = resultSoma.ToString("0#")
         Dim resultSubt As Integer = CInt(strResultSoma.Substring(1, 1))
 
-        If digitoVerificador = (10 - resultSubt) Then
+        If digitoVerificador = ((10 - resultSubt) Mod 10) Then
             Return True
         Else
             Return False
