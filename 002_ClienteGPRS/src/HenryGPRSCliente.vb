@@ -124,6 +124,7 @@ Public Class HenryGPRSCliente
     End Property
 
     Public Sub Cancelar()
+        Dim scfAnterior As System.ServiceModel.DuplexChannelFactory(Of IServidorComunicacao) = _scf
         Try
             Dim comunicacao As IServidorComunicacao = AbrirCanal()
             comunicacao.Cancelar()
@@ -134,6 +135,8 @@ Public Class HenryGPRSCliente
             OnFimComunicacao(New RespostaComunicacao() With {.Mensagem = "Não foi possível conectar com o servidor", .Erro = True}, Nothing)
         Catch ex As Exception
             OnFimComunicacao(New RespostaComunicacao() With {.Mensagem = "Houve um erro ao comunicar com o servidor: " & ex.Message, .Erro = True}, Nothing)
+        Finally
+            If scfAnterior IsNot Nothing Then scfAnterior.Abort()
         End Try
     End Sub
 
