@@ -92,7 +92,7 @@ Public Class CadastroDigitais
         End With
     End Sub
 
-    Public Function IncluirDigital(DadosDigital As CadastroDigitais.stDigital) As ResultadoGravacaoDigital
+    Public Function IncluirDigital(ByRef DadosDigital As CadastroDigitais.stDigital) As ResultadoGravacaoDigital
         Try
             Dim MeuBanco As Dados = New Dados
             Dim Conn As IDBConnection = MeuBanco.RetornaConexao(Online.CaminhoAplicacao)
@@ -227,7 +227,7 @@ Public Class CadastroDigitais
         str.Append(String.Format("DELETE FROM funcionarios_digitais WHERE funcionario_id = {0}", funcionarioId))
         If dedo <> 255 Then str.Append(String.Format(" AND dedo = {0}", dedo))
         str.Append(String.Format(" AND (tipo_biometria = {0}", biometria))
-        If EhBiometriaSuprema(biometria) Then str.Append(String.Format(" OR tipo_biometria = {0}", RetornaFiltro8x7x(biometria)))
+        If EhBiometriaSuprema(biometria) Then str.Append(String.Format(" OR tipo_biometria = {0} OR tipo_biometria IS NULL", RetornaFiltro8x7x(biometria)))
         str.Append(")")
         Conn.RetornaTabela(str.ToString(), 0)
     End Sub
