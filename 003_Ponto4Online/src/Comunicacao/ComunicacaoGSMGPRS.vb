@@ -151,6 +151,9 @@ ProximaTentativa:
                     Else
                         numLidos = streamTcp.Read(dadosPacote, 0, restante)
                     End If
+                    If numLidos = 0 Then
+                        Return False
+                    End If
                     Buffer.BlockCopy(dadosPacote, 0, dados, deslocamento, numLidos)
                     deslocamento += numLidos
                     restante -= numLidos
@@ -176,7 +179,9 @@ ProximaTentativa:
             clienteTcp = New TcpClient()
             Try
                 If asyncResult.IsCompleted Then
-                    clienteTcp = listenerTcp.EndAcceptTcpClient(asyncResult)
+                    Dim aceito As TcpClient = listenerTcp.EndAcceptTcpClient(asyncResult)
+                    clienteTcp.Close()
+                    clienteTcp = aceito
                     streamTcp = clienteTcp.GetStream()
                     ' The timeouts here are 60 seconds, six times those of the TCP/IP transport.
                     streamTcp.ReadTimeout = 60000
