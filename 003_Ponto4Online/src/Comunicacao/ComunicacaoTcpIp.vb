@@ -20,6 +20,7 @@ Namespace Comunicacao
         Private clienteTcp As TcpClient
         Private streamTcp As NetworkStream
         Private estaConectado As Boolean
+        Private ReadOnly travaConexao As New Object()
 
         Sub New(ByVal ip As String, ByVal porta As Integer, ByVal desativarIcmp As Boolean)
             Me.ip = ip
@@ -57,9 +58,12 @@ Namespace Comunicacao
             Try
                 ' The connect is asynchronous. ConnectCallback sets estaConectado, and the wait
                 ' below polls that flag for at most 5 seconds.
-                clienteTcp.BeginConnect(ip, porta, AddressOf ConnectCallback, Nothing)
+                clienteTcp.BeginConnect(ip, porta, AddressOf ConnectCallback, clienteTcp)
                 EsperarConectarOuTimeout()
-                Return Me.estaConectado
+                SyncLock travaConexao
+                    If Not Me.estaConectado Then Desconectar()
+                    Return Me.estaConectado
+                End SyncLock
             Catch ex As Exception
                 Return False
             End Try
@@ -155,6 +159,9 @@ ProximaTentativa:
                     Else
                         numLidos = streamTcp.Read(dadosPacote, 0, restante)
                     End If
+                    If numLidos <= 0 Then
+                        Return False
+                    End If
                     Buffer.BlockCopy(dadosPacote, 0, dados, deslocamento, numLidos)
                     deslocamento += numLidos
                     restante -= numLidos
@@ -169,18 +176,27 @@ ProximaTentativa:
         End Function
 
         Private Sub ConnectCallback(ByVal asyncResult As IAsyncResult)
+            Dim cliente As TcpClient = DirectCast(asyncResult.AsyncState, TcpClient)
             Try
                 If asyncResult.IsCompleted Then
-                    clienteTcp.EndConnect(asyncResult)
-                    streamTcp = clienteTcp.GetStream()
-                    ' With 10-second timeouts, a stalled Read or Write throws, and the callers
-                    ' turn that into False.
-                    streamTcp.ReadTimeout = 10000
-                    streamTcp.WriteTimeout = 10000
-                    estaConectado = True
+                    cliente.EndConnect(asyncResult)
+                    SyncLock travaConexao
+                        If cliente IsNot clienteTcp Then
+                            cliente.Close()
+                            Return
+                        End If
+                        streamTcp = cliente.GetStream()
+                        ' With 10-second timeouts, a stalled Read or Write throws, and the callers
+                        ' turn that into False.
+                        streamTcp.ReadTimeout = 10000
+                        streamTcp.WriteTimeout = 10000
+                        estaConectado = True
+                    End SyncLock
                 End If
             Catch ex As Exception
-                estaConectado = False
+                SyncLock travaConexao
+                    If cliente Is clienteTcp Then estaConectado = False
+                End SyncLock
             End Try
         End Sub
 
