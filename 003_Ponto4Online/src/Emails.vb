@@ -45,8 +45,12 @@ Friend Class Emails
         ' Credentials are set even when the user and password settings are empty.
         Servidor_SMTP.Credentials = New Net.NetworkCredential(credencialUsuario, credencialSenha)
         ' Exceptions from Send reach the caller.
-        Servidor_SMTP.Send(Email)
-        Email.Dispose()
+        Try
+            Servidor_SMTP.Send(Email)
+        Finally
+            Email.Dispose()
+            Servidor_SMTP.Dispose()
+        End Try
     End Sub
 
 End Class
