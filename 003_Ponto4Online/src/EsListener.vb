@@ -53,9 +53,12 @@ Public Class EsListener
         If myLISTENER Is Nothing Then Exit Sub
 
         Dim rStr As String = Nothing
+        Dim cSocket As TcpClient = Nothing
+        Dim cStream As NetworkStream = Nothing
+        Dim armed As Boolean = False
         Try
-            Dim cSocket As TcpClient = myLISTENER.EndAcceptTcpClient(ar)
-            Dim cStream As NetworkStream = cSocket.GetStream()
+            cSocket = myLISTENER.EndAcceptTcpClient(ar)
+            cStream = cSocket.GetStream()
             ' The buffer is one byte longer than ReceiveBufferSize, so it always holds a
             ' trailing zero that the IndexOf(Chr(0)) cut below depends on.
             Dim cStrBytes(cSocket.ReceiveBufferSize) As Byte
@@ -72,6 +75,7 @@ Public Class EsListener
             ' The next accept is armed before decoding, so another sender can connect while
             ' this event is still being handled.
             StartSocket()
+            armed = True
 
             rStr = Encoding.ASCII.GetString(cStrBytes)
 
@@ -79,6 +83,15 @@ Public Class EsListener
 
         Catch se As Exception
             ' serious application should display some kind of error
+            If Not armed Then
+                Try
+                    StartSocket()
+                Catch
+                End Try
+            End If
+        Finally
+            If Not cStream Is Nothing Then cStream.Close()
+            If Not cSocket Is Nothing Then cSocket.Close()
         End Try
 
         If Not rStr Is Nothing Then
