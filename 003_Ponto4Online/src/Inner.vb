@@ -922,6 +922,7 @@ Friend Class Inner
                         If PararOnline Then
                             Exit For
                         End If
+                        Try
                         Select Case estado(i)
                             Case EstadoOnline.Conectar
                                 If Ping(Integer.Parse(lstInners(i).codigo)) = 0 Then
@@ -1108,11 +1109,15 @@ Friend Class Inner
                                     If (Now - lastcheck(i)).TotalSeconds > 3 Then
                                         lastcheck(i) = Date.Now
                                         If PingOnLine(Integer.Parse(lstInners(i).codigo)) <> 0 Then
+                                            RaiseEvent MudouEstado(lstInners(i).codigo, EstadoOnline.Conectar)
                                             estado(i) = EstadoOnline.Conectar
                                         End If
                                     End If
                                 End If
                         End Select
+                        Catch ex As Exception
+                            Log.GravaLog(ex)
+                        End Try
                     Next
                 Loop
                 Desconectar()
@@ -1296,8 +1301,8 @@ Friend Class Inner
                     ' Hour 7 and minute 5 give "07:05".
                     reg.hora = hora.ToString("00") & ":" & minuto.ToString("00").ToString
                     ' Only the first 16 characters are kept. Card text shorter than 16 characters
-                    ' makes Substring throw.
-                    reg.cracha = cracha.ToString.Substring(0, 16)
+                    ' is kept whole.
+                    reg.cracha = cracha.ToString.Substring(0, Math.Min(16, cracha.Length))
                     reg.saida = sentido = 11
                     lst.Add(reg)
                     reg = Nothing
