@@ -19,6 +19,7 @@ Class TCP
         server = New TcpListener(IPAddress.Parse(RetornaIPLocal), Porta)
         server.Start()
 
+        parar = False
         t = New Threading.Thread(AddressOf TestaDados)
         t.Start()
     End Sub
@@ -43,14 +44,19 @@ Class TCP
 
         Try
             Dim strb As New StringBuilder
-            parar = False
 
             While Not parar
                 ' Polls Pending instead of blocking in Accept so that the stop flag is seen.
                 If server.Pending Then
+                    Try
                     Using cliente As Socket = server.AcceptSocket
                         Dim dados(cliente.ReceiveBufferSize - 1) As Byte
-                        cliente.Receive(dados, cliente.ReceiveBufferSize, SocketFlags.None)
+                        Dim total As Integer = 0
+                        Dim lidos As Integer
+                        Do
+                            lidos = cliente.Receive(dados, total, dados.Length - total, SocketFlags.None)
+                            total += lidos
+                        Loop While lidos > 0 AndAlso total < dados.Length AndAlso Array.IndexOf(dados, CByte(0), 0, total) < 0
 
                         strb.Length = 0
 
@@ -64,6 +70,9 @@ Class TCP
                         RaiseEvent ChegouDados(strb.ToString)
                         cliente.Close()
                     End Using
+                    Catch ex As Exception
+                        Log.GravaLog(ex)
+                    End Try
                 End If
                 Threading.Thread.Sleep(200)
             End While
