@@ -107,116 +107,173 @@ Public Class WatchCommOnline
 
     Public Function EnviarDataHora() As Galnelia.WatchComm.Comunicacao.RetornoComunicacao
         PausarOnline()
-        EnviarDataHora = m_comunicacao.EnviarDataHora()
-        ContinuarOnline()
+        Try
+            EnviarDataHora = m_comunicacao.EnviarDataHora()
+        Finally
+            ContinuarOnline()
+        End Try
     End Function
 
     Public Function EnviarEmpresa() As Galnelia.WatchComm.Comunicacao.RetornoComunicacao
         PausarOnline()
-        EnviarEmpresa = m_comunicacao.EnviarEmpresa
-        ContinuarOnline()
+        Try
+            EnviarEmpresa = m_comunicacao.EnviarEmpresa
+        Finally
+            ContinuarOnline()
+        End Try
     End Function
 
     Public Function EnviarFuncionarios() As Galnelia.WatchComm.Comunicacao.RetornoComunicacao
         PausarOnline()
-        EnviarFuncionarios = m_comunicacao.EnviarFuncionarios()
-        ContinuarOnline()
+        Try
+            EnviarFuncionarios = m_comunicacao.EnviarFuncionarios()
+        Finally
+            ContinuarOnline()
+        End Try
     End Function
 
     Public Function ReceberRegistros(ByRef lista As System.Collections.Generic.List(Of Galnelia.WatchComm.Comunicacao.Batida)) As Galnelia.WatchComm.Comunicacao.RetornoComunicacao
         PausarOnline()
-        ReceberRegistros = m_comunicacao.ReceberRegistros(lista)
-        ContinuarOnline()
+        Try
+            ReceberRegistros = m_comunicacao.ReceberRegistros(lista)
+        Finally
+            ContinuarOnline()
+        End Try
     End Function
 
     Public Function EnviarConfiguracoesParciais(ByVal config As Galnelia.WatchComm.Comunicacao.Configuracoes) As Galnelia.WatchComm.Comunicacao.RetornoComunicacao
         PausarOnline()
-        EnviarConfiguracoesParciais = m_comunicacao.EnviarConfiguracoesParciais(config)
-        ContinuarOnline()
+        Try
+            EnviarConfiguracoesParciais = m_comunicacao.EnviarConfiguracoesParciais(config)
+        Finally
+            ContinuarOnline()
+        End Try
     End Function
 
     Public Function EnviarConfiguracoes(ByVal config As Galnelia.WatchComm.Comunicacao.Configuracoes) As Galnelia.WatchComm.Comunicacao.RetornoComunicacao
         PausarOnline()
-        EnviarConfiguracoes = m_comunicacao.EnviarConfiguracoes(config)
-        ContinuarOnline()
+        Try
+            EnviarConfiguracoes = m_comunicacao.EnviarConfiguracoes(config)
+        Finally
+            ContinuarOnline()
+        End Try
     End Function
 
     Public Function ReceberConfiguracoes(ByVal config As Galnelia.WatchComm.Comunicacao.Configuracoes) As Galnelia.WatchComm.Comunicacao.RetornoComunicacao
         PausarOnline()
-        ReceberConfiguracoes = m_comunicacao.ReceberConfiguracoes(config)
-        ContinuarOnline()
+        Try
+            ReceberConfiguracoes = m_comunicacao.ReceberConfiguracoes(config)
+        Finally
+            ContinuarOnline()
+        End Try
     End Function
 
     Public Function ObterStatus(ByRef status As Galnelia.WatchComm.Comunicacao.EstruturaStatus) As Galnelia.WatchComm.Comunicacao.RetornoComunicacao
         PausarOnline()
-        ObterStatus = m_comunicacao.ObterStatus(status)
-        ContinuarOnline()
+        Try
+            ObterStatus = m_comunicacao.ObterStatus(status)
+        Finally
+            ContinuarOnline()
+        End Try
     End Function
 
     Public Function ObterStatusBobina() As Galnelia.WatchComm.Comunicacao.RetornoComunicacao
         PausarOnline()
-        ObterStatusBobina = m_comunicacao.ObterStatusBobina()
-        ContinuarOnline()
+        Try
+            ObterStatusBobina = m_comunicacao.ObterStatusBobina()
+        Finally
+            ContinuarOnline()
+        End Try
     End Function
 
     Public Function ReposicionarPonteiroMRP(ByVal data As Date) As Galnelia.WatchComm.Comunicacao.RetornoComunicacao
         PausarOnline()
-        ReposicionarPonteiroMRP = m_comunicacao.ReposicionarPonteiroMRP(data)
-        ContinuarOnline()
+        Try
+            ReposicionarPonteiroMRP = m_comunicacao.ReposicionarPonteiroMRP(data)
+        Finally
+            ContinuarOnline()
+        End Try
     End Function
 
     Public Function ReposicionarPonteiroMRP(ByVal nsr As String) As Galnelia.WatchComm.Comunicacao.RetornoComunicacao
         PausarOnline()
-        ReposicionarPonteiroMRP = m_comunicacao.ReposicionarPonteiroMRP(nsr)
-        ContinuarOnline()
+        Try
+            ReposicionarPonteiroMRP = m_comunicacao.ReposicionarPonteiroMRP(nsr)
+        Finally
+            ContinuarOnline()
+        End Try
     End Function
 
     Public Function ReposicionarPonteiroMRP() As Galnelia.WatchComm.Comunicacao.RetornoComunicacao
         PausarOnline()
-        ReposicionarPonteiroMRP = m_comunicacao.ReposicionarPonteiroMRP()
-        ContinuarOnline()
+        Try
+            ReposicionarPonteiroMRP = m_comunicacao.ReposicionarPonteiroMRP()
+        Finally
+            ContinuarOnline()
+        End Try
     End Function
 
     Public Function ObterCredenciais(ByRef lista As System.Collections.Generic.List(Of Galnelia.WatchComm.Comunicacao.Credencial)) As Galnelia.WatchComm.Comunicacao.RetornoComunicacao
         PausarOnline()
-        ObterCredenciais = m_comunicacao.ObterCredenciais(lista)
-        ContinuarOnline()
+        Try
+            ObterCredenciais = m_comunicacao.ObterCredenciais(lista)
+        Finally
+            ContinuarOnline()
+        End Try
     End Function
 
     Public Function ApagarCadastroDeFuncionarios(ByVal credenciais As System.Collections.Generic.List(Of Galnelia.WatchComm.Comunicacao.Credencial)) As Galnelia.WatchComm.Comunicacao.RetornoComunicacao
         PausarOnline()
-        ApagarCadastroDeFuncionarios = m_comunicacao.ApagarCadastroDeFuncionarios(credenciais)
-        ContinuarOnline()
+        Try
+            ApagarCadastroDeFuncionarios = m_comunicacao.ApagarCadastroDeFuncionarios(credenciais)
+        Finally
+            ContinuarOnline()
+        End Try
     End Function
 
     Public Function ApagarCadastroDeFuncionarios() As Galnelia.WatchComm.Comunicacao.RetornoComunicacao
         PausarOnline()
-        ApagarCadastroDeFuncionarios = m_comunicacao.ApagarCadastroDeFuncionarios()
-        ContinuarOnline()
+        Try
+            ApagarCadastroDeFuncionarios = m_comunicacao.ApagarCadastroDeFuncionarios()
+        Finally
+            ContinuarOnline()
+        End Try
     End Function
 
     Public Function ListarBiometrias(ByRef listaBiometrias As System.Collections.Generic.List(Of Galnelia.WatchComm.Comunicacao.Biometria)) As Galnelia.WatchComm.Comunicacao.RetornoComunicacao
         PausarOnline()
-        ListarBiometrias = m_comunicacao.ListarBiometrias(listaBiometrias)
-        ContinuarOnline()
+        Try
+            ListarBiometrias = m_comunicacao.ListarBiometrias(listaBiometrias)
+        Finally
+            ContinuarOnline()
+        End Try
     End Function
 
     Public Function EnviarDigitais(ByRef listaBiometrias As System.Collections.Generic.List(Of Galnelia.WatchComm.Comunicacao.Biometria)) As Galnelia.WatchComm.Comunicacao.RetornoComunicacao
         PausarOnline()
-        EnviarDigitais = m_comunicacao.EnviarDigitais(listaBiometrias)
-        ContinuarOnline()
+        Try
+            EnviarDigitais = m_comunicacao.EnviarDigitais(listaBiometrias)
+        Finally
+            ContinuarOnline()
+        End Try
     End Function
 
     Public Function ApagarDigitais(ByVal lista As System.Collections.Generic.IEnumerable(Of String)) As Galnelia.WatchComm.Comunicacao.RetornoComunicacao
         PausarOnline()
-        ApagarDigitais = m_comunicacao.ApagarDigitais(lista)
-        ContinuarOnline()
+        Try
+            ApagarDigitais = m_comunicacao.ApagarDigitais(lista)
+        Finally
+            ContinuarOnline()
+        End Try
     End Function
 
     Public Function ApagarDigitais() As Galnelia.WatchComm.Comunicacao.RetornoComunicacao
         PausarOnline()
-        ApagarDigitais = m_comunicacao.ApagarDigitais()
-        ContinuarOnline()
+        Try
+            ApagarDigitais = m_comunicacao.ApagarDigitais()
+        Finally
+            ContinuarOnline()
+        End Try
     End Function
 
     Public Sub CancelarComunicacao()
