@@ -57,6 +57,7 @@ Public Class PrimmeAcessoTestes
         cfg.MensagemDisplay = "PORTARIA 1"
         cfg.MensagemEntradaLinha1 = HenryPrimmeAcesso.TipoMensagensPadrao.Personalizada
         cfg.MensagemEntradaLinha1Personalizada = "BEM VINDO"
+        cfg.Leitor1 = New HenryPrimmeAcesso.sConfigLeitor With {.Configuracao = HenryPrimmeAcesso.ConfiguracoesLeitores.BarrasMifare}
         equip.Config = _primme.RetornaStringConfigArquivo(cfg)
         Assert.False(_primme.EnviaConfiguracoes(equip).ErroComunicacao)
         Assert.False(_primme.EnviaMensagensPadrao(equip).ErroComunicacao)
@@ -68,6 +69,7 @@ Public Class PrimmeAcessoTestes
         cfg = _primme.RetornaConfigArquivo(equip.Config)
         Assert.Equal("PORTARIA 1", cfg.MensagemDisplay)
         Assert.Equal("BEM VINDO", cfg.MensagemEntradaLinha1Personalizada)
+        Assert.Equal(HenryPrimmeAcesso.ConfiguracoesLeitores.BarrasMifare, cfg.Leitor1.Configuracao)
         File.WriteAllText(_pasta001 & "batidas.txt", "15/12/2026 08:00:00;123;E" & vbCrLf)
         Dim valor As String = ""
         Assert.False(_primme.RecebeStatus(equip, HenryPrimmeAcesso.TiposStatus.QtdeRegistrosNaoColetados, valor).ErroComunicacao)
@@ -77,16 +79,17 @@ Public Class PrimmeAcessoTestes
     <Fact>
     Public Sub EnvAutomaticoEnviaDataFuncionariosEHorarios()
         File.WriteAllLines(_pasta001 & "fun_sai.txt", {LinhaFuncionario("JOSE DA SILVA", "12345678901", "123"), LinhaFuncionario("SEM IDENTIFICADOR", "222", ""), LinhaFuncionario("ANA LIMA", "333", "456")})
-        File.WriteAllLines(_pasta001 & "per_sai.txt", {"0800 090 0111110", "1300 240 0111110"})
-        File.WriteAllLines(_pasta001 & "lst_sai.txt", {"001001002"})
+        File.WriteAllLines(_pasta001 & "per_sai.txt", {"0800 090 0111110", "1300 240 0111110", "2300 060 0000001"})
+        File.WriteAllLines(_pasta001 & "lst_sai.txt", {"001001002", "002003"})
         _sim.DiferencaRelogio = TimeSpan.FromDays(-3)
         Assert.Equal(0, Executar("env", "2", "1", "127.0.0.1", "data", "funcionarios", "horarios"))
         Assert.True(Math.Abs((_sim.Relogio - Date.Now).TotalMinutes) < 1)
         Assert.Equal({"JOSE DA SILVA", "ANA LIMA"}, _sim.Usuarios.Values.Select(Function(u) u.Nome).ToArray())
         Assert.Equal({"123", "456"}, _sim.Cartoes.Keys.ToArray())
         Assert.Equal({"012345678901", "000000000333"}, File.ReadAllLines(_pasta001 & "envio_ok.txt").Select(Function(l) l.Trim(ChrW(&HFEFF))).ToArray())
-        Assert.Equal(2, _sim.Periodos.Count)
+        Assert.Equal(3, _sim.Periodos.Count)
         Assert.Equal("1[08:00:00[09:30:00[23456", _sim.Periodos("1"))
+        Assert.Equal("3[23:00:00[00:00:00[7", _sim.Periodos("3"))
         Assert.Equal("1[[2[1}2", _sim.Horarios("1"))
     End Sub
 
@@ -102,9 +105,9 @@ Public Class PrimmeAcessoTestes
 
     <Fact>
     Public Sub PessoaRecusadaPeloTerminalApareceNaMensagem()
-        File.WriteAllLines(_pasta001 & "fun_sai.txt", {LinhaFuncionario("ANA LIMA", "333", "456"), LinhaFuncionario("PEDRO ALVES", "444", "12A")})
+        File.WriteAllLines(_pasta001 & "fun_sai.txt", {LinhaFuncionario("ANA LIMA", "333", "456"), LinhaFuncionario("PEDRO ALVES", "444", "12A"), LinhaFuncionario("JOAO", "555", "4X"), LinhaFuncionario("LIA", "666", "5Y")})
         Assert.Equal(0, Executar("env", "2", "1", "127.0.0.1", "funcionarios"))
-        Assert.Contains(": 12A - PEDRO ALVES", File.ReadAllText(_pasta001 & "Log-Prisma.txt"))
+        Assert.Contains(": 12A - PEDRO ALVES, 4X - JOAO, 5Y - LIA", File.ReadAllText(_pasta001 & "Log-Prisma.txt"))
         Assert.Equal({"456"}, _sim.Usuarios.Keys.ToArray())
     End Sub
 
