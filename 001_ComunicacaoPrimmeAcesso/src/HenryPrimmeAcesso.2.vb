@@ -73,7 +73,7 @@ Partial Public Class HenryPrimmeAcesso
 
         'define o valor de limite de blocos
         If Configs.TipoComu = TiposComunicacao.GPRS Then
-            limite = 5
+            limite = DIVISAO_PACOTE_ENVIO_3G_GPRS
         ElseIf ModeloEquipamento = TiposModelo.PRIMMESF OrElse ModeloEquipamento = TiposModelo.ARGOS Then
             limite = DIVISAO_PACOTE_ENVIO_ARGOS
         Else
@@ -145,19 +145,19 @@ Partial Public Class HenryPrimmeAcesso
 
                     For I = 0 To RetornoMatriculas.Length - 1
 
-                        Dim teste = Somente_Numeros(RetornoMatriculas(I))
+                        Dim matriculaNumerica = Somente_Numeros(RetornoMatriculas(I))
 
                         ' ARGOS can repeat entries across blocks, so numbers already collected are
                         ' blanked and skipped.
                         If ModeloEquipamento = TiposModelo.ARGOS Then
                             If ArrayTemp.Contains(TiraZerosEsquerda(RetornoMatriculas(I))) Then
-                                teste = ""
+                                matriculaNumerica = ""
                             End If
                         End If
 
                         ' Empty entries and "0" entries are not stored, but they still advance the
                         ' index for non-ARGOS models.
-                        If Not String.IsNullOrEmpty(teste) And teste <> "0" Then
+                        If Not String.IsNullOrEmpty(matriculaNumerica) And matriculaNumerica <> "0" Then
                             ArrayTemp.Add(TiraZerosEsquerda(RetornoMatriculas(I)))
                         End If
 

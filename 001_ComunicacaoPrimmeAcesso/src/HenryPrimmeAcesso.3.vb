@@ -502,57 +502,57 @@ Partial Public Class HenryPrimmeAcesso
 
                     ElseIf PartesLinha(0) = PC_CONFIG_LEITOR_1 Then
 
-                        DadosConfig.Leitor1 = sConfigLeitor.Parse(PartesLinha(1).ToString)
+                        DadosConfig.Leitor1 = sConfigLeitor.Parse(PartesLinha(1))
 
                     ElseIf PartesLinha(0) = PC_CONFIG_LEITOR_2 Then
 
-                        DadosConfig.Leitor2 = sConfigLeitor.Parse(PartesLinha(1).ToString)
+                        DadosConfig.Leitor2 = sConfigLeitor.Parse(PartesLinha(1))
 
                     ElseIf PartesLinha(0) = PC_CONFIG_LEITOR_3 Then
 
                         ' Reader 3 fills the biometric reader settings with its own parser, and
                         ' reader 4 below fills the external reader.
-                        DadosConfig.LeitorBiometria = sConfigLeitorBio.Parse(PartesLinha(1).ToString)
+                        DadosConfig.LeitorBiometria = sConfigLeitorBio.Parse(PartesLinha(1))
 
                     ElseIf PartesLinha(0) = PC_CONFIG_LEITOR_4 Then
 
-                        DadosConfig.LeitorExterno = sConfigLeitor.Parse(PartesLinha(1).ToString)
+                        DadosConfig.LeitorExterno = sConfigLeitor.Parse(PartesLinha(1))
 
                     ElseIf PartesLinha(0) = PC_CONFIG_LEITOR_5 Then
 
-                        DadosConfig.Leitor5 = sConfigLeitor.Parse(PartesLinha(1).ToString)
+                        DadosConfig.Leitor5 = sConfigLeitor.Parse(PartesLinha(1))
 
                     ElseIf PartesLinha(0) = PC_CONFIG_TECLADO Then
 
-                        DadosConfig.DirecaoTeclado = sConfigDirecaoTeclado.Parse(PartesLinha(1).ToString)
+                        DadosConfig.DirecaoTeclado = sConfigDirecaoTeclado.Parse(PartesLinha(1))
 
                     ElseIf PartesLinha(0) = PC_CONFIG_ENTRADA_DIGITAL1 Then
 
-                        DadosConfig.ConfigEntradaDigital1 = sConfigEntradaDig.Parse(PartesLinha(1).ToString)
+                        DadosConfig.ConfigEntradaDigital1 = sConfigEntradaDig.Parse(PartesLinha(1))
 
                     ElseIf PartesLinha(0) = PC_CONFIG_ENTRADA_DIGITAL2 Then
 
-                        DadosConfig.ConfigEntradaDigital2 = sConfigEntradaDig.Parse(PartesLinha(1).ToString)
+                        DadosConfig.ConfigEntradaDigital2 = sConfigEntradaDig.Parse(PartesLinha(1))
 
                     ElseIf PartesLinha(0) = PC_CONFIG_ENTRADA_DIGITAL3 Then
 
-                        DadosConfig.ConfigEntradaDigital3 = sConfigEntradaDig.Parse(PartesLinha(1).ToString)
+                        DadosConfig.ConfigEntradaDigital3 = sConfigEntradaDig.Parse(PartesLinha(1))
 
                     ElseIf PartesLinha(0) = PC_CONFIG_ENTRADA_DIGITAL4 Then
 
-                        DadosConfig.ConfigEntradaDigital4 = sConfigEntradaDig.Parse(PartesLinha(1).ToString)
+                        DadosConfig.ConfigEntradaDigital4 = sConfigEntradaDig.Parse(PartesLinha(1))
 
                     ElseIf PartesLinha(0) = PC_CONFIG_RELE1 Then
 
-                        DadosConfig.Rele1 = sConfigRele.Parse(PartesLinha(1).ToString)
+                        DadosConfig.Rele1 = sConfigRele.Parse(PartesLinha(1))
 
                     ElseIf PartesLinha(0) = PC_CONFIG_RELE2 Then
 
-                        DadosConfig.Rele2 = sConfigRele.Parse(PartesLinha(1).ToString)
+                        DadosConfig.Rele2 = sConfigRele.Parse(PartesLinha(1))
 
                     ElseIf PartesLinha(0) = PC_CONFIG_RELE3 Then
 
-                        DadosConfig.Rele3 = sConfigRele.Parse(PartesLinha(1).ToString)
+                        DadosConfig.Rele3 = sConfigRele.Parse(PartesLinha(1))
 
                     ElseIf PartesLinha(0) = PC_CONFIG_TAMPER_EXTERNO Then
 

@@ -33,13 +33,13 @@ Partial Public Class HenryPrimmeAcesso
         ' mode below overrides all of them with 1.
         Select Case Configs.TipoComu
             Case TiposComunicacao.GPRS
-                tamanho_pacote = 5
+                tamanho_pacote = DIVISAO_PACOTE_ENVIO_3G_GPRS
             Case Else
                 Select Case DadosConfig.Modelo
                     Case TiposModelo.ARGOS
                         tamanho_pacote = DIVISAO_PACOTE_ENVIO_ARGOS
                     Case TiposModelo.PRIMMESF
-                        tamanho_pacote = 5
+                        tamanho_pacote = DIVISAO_PACOTE_ENVIO_PRIMMESF
                     Case Else
                         tamanho_pacote = DIVISAO_PACOTE_ENVIO_PRIMME
                 End Select
@@ -309,7 +309,7 @@ FimEnvio:
 
         For LoopEspera = 1 To loop1
             If _op_cancelada Then Exit For
-            Threading.Thread.Sleep(PING_TIMEOUT)
+            Threading.Thread.Sleep(1000)
         Next
 
     End Sub
@@ -375,7 +375,7 @@ FimEnvio:
                     If msg.Length <> 0 Then
                         ' Records are cut from the end of msg until 384 characters or fewer
                         ' remain.
-                        While msg.Length > 384
+                        While msg.Length > TAMANHO_TEMPLATE
                             If DadosConfig.LeitorBiometria.ModuloBiometrico = sConfigLeitorBio.ConfiguracoesBiometria.F1000 Then
                                 'Exemplo de retorno do F1000------------------------------------------------------------------
                                 'D]0112345678901234}R}F}1}1316]}G, 0}N}0}0882YhYhYjYnYmYmYoWomnnnmnonn.....tem o template
@@ -411,12 +411,12 @@ FimEnvio:
                                 ' 384 template bytes, 386 in all. Example: a 400-character msg
                                 ' yields one record starting at position 14 and leaves 14
                                 ' characters.
-                                nums = 384 + 2
+                                nums = TAMANHO_TEMPLATE + 2
 
                                 BufferDigital = msg.ToString().Substring(msg.Length - nums, nums)
                                 msg = msg.Remove(msg.Length - nums, nums)
 
-                                ReDim dado(384 - 1)
+                                ReDim dado(TAMANHO_TEMPLATE - 1)
 
                                 'para o dedo que vem na frente,
                                 For loop2 = 0 To dado.Length - 1
@@ -594,7 +594,7 @@ FimEnvio:
         ' the '+' after the command. The field after it is the error code. It runs up to the next
         ' '+' and never includes the last two bytes.
         For loop1 = 3 To buf.Length - 1
-            If buf(loop1) = 43 Then
+            If buf(loop1) = PC_SEPARADOR_BYTE Then
                 inicioBuff = loop1 + 1
                 Exit For
             End If
@@ -602,7 +602,7 @@ FimEnvio:
 
         myUltimoCodigoErro = ""
         For loop1 = inicioBuff To buf.Length - 3
-            If buf(loop1) = 43 Then Exit For
+            If buf(loop1) = PC_SEPARADOR_BYTE Then Exit For
             myUltimoCodigoErro &= Chr(buf(loop1))
         Next
         myUltimoCodigoErro = TiraZerosEsquerda(myUltimoCodigoErro)
@@ -668,7 +668,7 @@ FimEnvio:
                     sizeData = 13
                 End If
                 ' Over GPRS a first byte other than STX (2) marks the read as failed.
-                If header(0) <> 2 Then
+                If header(0) <> PC_STARTER_BYTE Then
                     Buffer.BufferComu = Nothing
                     Buffer.Erro = True
                     GoTo ReadDataComErro
@@ -758,13 +758,13 @@ ReadDataComErro:
             arr.Add(Asc(MensagemFixa.Chars(0)))
             arr.Add(Asc(MensagemFixa.Chars(1)))
         End If
-        arr.Add(43)
+        arr.Add(PC_SEPARADOR_BYTE)
 
         For loop1 = 0 To Comando.Length - 1
             arr.Add(Asc(Comando.Chars(loop1)))
         Next
 
-        arr.Add(43)
+        arr.Add(PC_SEPARADOR_BYTE)
         arr.Add(Asc(VersaoComando.Chars(0)))
         arr.Add(Asc(VersaoComando.Chars(1)))
 
@@ -787,8 +787,8 @@ ReadDataComErro:
         chk = CheckSum(arr.ToArray)
         arr.Add(chk)
 
-        arr.Insert(0, 2)
-        arr.Add(3)
+        arr.Insert(0, PC_STARTER_BYTE)
+        arr.Add(PC_ENDER_BYTE)
     End Sub
 
     Private Function BoolParaProtocolo(ByVal bool As Boolean) As String

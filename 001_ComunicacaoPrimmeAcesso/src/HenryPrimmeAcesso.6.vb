@@ -82,15 +82,15 @@ Partial Public Class HenryPrimmeAcesso
 
         Select Case status
             Case TiposStatus.QtdeDigitais
-                cmd = "D"
+                cmd = PC_STATUS_DIGITAIS
             Case TiposStatus.QtdeUsuarios
-                cmd = "U"
+                cmd = PC_STATUS_USUARIOS
             Case TiposStatus.QtdeRegistrosTotais
-                cmd = "R"
+                cmd = PC_STATUS_REGISTROS
             Case TiposStatus.QtdeRegistrosNaoColetados
                 cmd = "RNC"
             Case TiposStatus.QtdeCartoesCadastrados
-                cmd = "C"
+                cmd = PC_STATUS_CARTOES
             Case TiposStatus.EquipamentoBloqueado
                 cmd = PC_STATUS_BLOQUEADO
         End Select
@@ -157,12 +157,12 @@ Partial Public Class HenryPrimmeAcesso
             sb.Length = 0
             If cfgREL.Modelo = TiposModelo.ARGOS OrElse cfgREL.Modelo = TiposModelo.PRIMMESF Then
                 sb.Append("T]")
-                sb.Append("20")
+                sb.Append(QTDE_REGISTROS_PACOTE_ARGOS)
                 sb.Append("]")
                 sb.Append(indice_inicial)
             Else
                 sb.Append("C]")
-                sb.Append(DIVISAO_PACOTE_ENVIO_PRIMME.ToString)
+                sb.Append(QTDE_REGISTROS_PACOTE.ToString)
                 sb.Append("]0")
             End If
             retResp = EnviaComandoPadrao(stEquip, sb.ToString(), PC_CMD_RECEBER_REGISTROS, dadosRec, False, "01")
@@ -187,7 +187,7 @@ Partial Public Class HenryPrimmeAcesso
 
             ' A first record shorter than 10 characters fails with code 240 stored in
             ' myUltimoCodigoErro. No MensagemErro is set here.
-            If regs(0).Length < DIVISAO_PACOTE_ENVIO_ARGOS Then
+            If regs(0).Length < 10 Then
                 Me.myUltimoCodigoErro = "240"
                 retResp.ErroComunicacao = True
 
@@ -229,7 +229,7 @@ Partial Public Class HenryPrimmeAcesso
                         ' Field 3 holds a 10-character date, one separator character and an
                         ' 8-character time. CDate parses the date with the current culture, and
                         ' Hora takes characters 11 to 18.
-                        stuReg.Data = CDate(campos(3).Substring(0, DIVISAO_PACOTE_ENVIO_ARGOS))
+                        stuReg.Data = CDate(campos(3).Substring(0, 10))
                         stuReg.Hora = campos(3).Substring(11, 8)
 
                         ' Any direction other than 1 or 2 keeps the TipoRegistro.Registro value
@@ -354,7 +354,7 @@ Partial Public Class HenryPrimmeAcesso
 
     Public Function Conectar(ByVal dadosEquipamento As stuEQUIPAMENTO) As ResultadoConectar
         'Caso algum modelo Henry (PrimmeS / PrimmePortaria / PrimmeAcesso Argos) for usar a porta serial, este tempo e necessario ja que o 
-        'ComunicaConfigs.vb nao esta sendo usado, visto que ele se aplica apenas para a comunicação TPC/IP; GPRS não está incluso
+        'ComunicaConfigs.vb nao esta sendo usado, visto que ele se aplica apenas para a comunicação TCP/IP; GPRS não está incluso
         'em tal condição
         If modPRINCIPAL.Configs.TipoComu = TiposComunicacao.GPRS Then
             'Espera de 5 segundos para iniciar a conexão, visto que a operação Desconectar() leva 5 segundos para ser concluída
@@ -400,7 +400,7 @@ Partial Public Class HenryPrimmeAcesso
         Else
             ' Three pings of PING_TIMEOUT ms each are sent unless ICMP is disabled for this
             ' equipment.
-            If Not dados.DesativarICMP AndAlso Not FazPing(modPRINCIPAL.Configs.IP, 3, PING_TIMEOUT) Then
+            If Not dados.DesativarICMP AndAlso Not FazPing(modPRINCIPAL.Configs.IP, PING_N_VEZES, PING_TIMEOUT) Then
                 Return ResultadoConectar.FalhaAoConectar
             End If
 
@@ -422,7 +422,7 @@ Partial Public Class HenryPrimmeAcesso
             Dim inicio As DateTime = Now
 
             Do While Not Me.IsConnected
-                System.Threading.Thread.Sleep(DIVISAO_PACOTE_ENVIO_PRIMME)
+                System.Threading.Thread.Sleep(50)
 
                 Dim tempoGasto As TimeSpan = Now.Subtract(inicio)
 
@@ -501,14 +501,14 @@ Partial Public Class HenryPrimmeAcesso
 
 #End Region
 
-    Private Function LimparLista(ByVal INDICE_MENSAGEM As String) As stuRESPOSTA_OFFLINE
+    Private Function LimparLista(ByVal comando As String) As stuRESPOSTA_OFFLINE
         Dim ComandoEnviar As String
         Dim buf As New sDadosLeitura
 
-        ' The body is fixed. INDICE_MENSAGEM supplies the command code.
+        ' The body is fixed. comando supplies the command code.
         ComandoEnviar = "1+L"
 
-        Return EnviaComandoPadrao(New stuEQUIPAMENTO, ComandoEnviar, INDICE_MENSAGEM, buf, False, PC_ERRO_VAZIO)
+        Return EnviaComandoPadrao(New stuEQUIPAMENTO, ComandoEnviar, comando, buf, False, PC_ERRO_VAZIO)
 
     End Function
 
@@ -606,7 +606,7 @@ Partial Public Class HenryPrimmeAcesso
 
         '   Localiza o início da resposta da lista
         For i As Integer = 0 To buffer.Length - 1
-            If buffer(i) = Asc("+"c) Then
+            If buffer(i) = PC_SEPARADOR_BYTE Then
                 inicio = i + 1
 
                 Exit For
@@ -617,7 +617,7 @@ Partial Public Class HenryPrimmeAcesso
 
         ' Reading stops at the next '+' or before the last two bytes, whichever comes first.
         For i As Integer = inicio To buffer.Length - 3
-            If buffer(i) = Asc("+"c) Then
+            If buffer(i) = PC_SEPARADOR_BYTE Then
                 Exit For
             End If
 

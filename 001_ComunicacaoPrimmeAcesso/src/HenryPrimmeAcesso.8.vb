@@ -37,7 +37,7 @@ Partial Public Class HenryPrimmeAcesso
         If buffer.Length <> 0 Then
             If Not _salvarEmArquivo Then
                 ' 43 is '+', the separator between the header and the payload.
-                bComu.Add(43)
+                bComu.Add(PC_SEPARADOR_BYTE)
             End If
             For i = 0 To buffer.Length - 1
                 bComu.Add(Asc(buffer(i)))
@@ -111,7 +111,7 @@ Partial Public Class HenryPrimmeAcesso
     ''' <summary>
     ''' Variant that uses the open link and returns the result code. It always frames the command
     ''' and always reads a reply, even when saving to file. It gives up waiting after
-    ''' DIVISAO_PACOTE_ENVIO_ARGOS + 1 replies with the wrong prefix, or earlier if the operation is
+    ''' 10 + 1 replies with the wrong prefix, or earlier if the operation is
     ''' cancelled.
     ''' </summary>
     Private Function EnviaComandoPadrao(ByVal buffer As String, ByVal comando As String, ByRef dResposta As sDadosLeitura) As ResultadosComunicacao
@@ -125,7 +125,7 @@ Partial Public Class HenryPrimmeAcesso
         Dim i, x As Integer
         Call MontaInicioBuffer(bComu, comando, "", PC_ERRO_VAZIO)
         If buffer.Length <> 0 Then
-            bComu.Add(43)
+            bComu.Add(PC_SEPARADOR_BYTE)
             For i = 0 To buffer.Length - 1
                 bComu.Add(Asc(buffer(i)))
             Next i
@@ -153,7 +153,7 @@ Partial Public Class HenryPrimmeAcesso
                     Return ResultadosComunicacao.HouveErroComunicacao
                 End If
             End If
-        Loop While x <= DIVISAO_PACOTE_ENVIO_ARGOS
+        Loop While x <= 10
 
         Dim resultado As ResultadosComunicacao
         resultado = ConfereRetornoComunicacao(dResposta.BufferComu)
@@ -186,7 +186,7 @@ Partial Public Class HenryPrimmeAcesso
         Dim i As Integer
         ' Scanning stops at Length - 3, so a '+' in the last two bytes is not counted.
         For i = 0 To bufferComu.Length - 3
-            If bufferComu(i) = 43 Then
+            If bufferComu(i) = PC_SEPARADOR_BYTE Then
                 Contador += 1
 
                 If Contador = 3 Then Exit For
@@ -240,14 +240,12 @@ Partial Public Class HenryPrimmeAcesso
     Public Structure sConfigRele
 
         Public Overrides Function ToString() As String
-            Dim s As String
             Dim str As String = String.Empty
 
             ' Disabled, or a time of zero, is always sent as "D}1". Parse reads "D" or an empty
             ' string back as Desativado with time 1.
-            If (Configuracao = 0) OrElse (Tempo = 0) Then
-                s = "D}1"
-                Return s
+            If (Configuracao = ConfiguracoesRele.Desativado) OrElse (Tempo = 0) Then
+                Return "D}1"
             Else
                 Select Case Configuracao
                     Case ConfiguracoesRele.SomenteEntrada
@@ -267,8 +265,7 @@ Partial Public Class HenryPrimmeAcesso
                 End Select
                 ' Example: SomenteSaida with Tempo 5 gives "S}5".
                 str &= Tempo
-                s = str
-                Return s
+                Return str
             End If
         End Function
 
@@ -316,13 +313,11 @@ Partial Public Class HenryPrimmeAcesso
         Dim Rele3 As Boolean
 
         Public Overrides Function ToString() As String
-            Dim s As String
             Dim str As String = String.Empty
             ' An input with no relay selected is sent as disabled. Example: Porta with relays 1
             ' and 3 gives "P}13".
-            If (Configuracao = 0) OrElse Not (Rele1 Or Rele2 Or Rele3) Then
-                s = "D}"
-                Return s
+            If (Configuracao = ConfiguracoesEntradasDig.Desabilitado) OrElse Not (Rele1 Or Rele2 Or Rele3) Then
+                Return "D}"
             Else
                 Select Case Configuracao
                     Case ConfiguracoesEntradasDig.Alarme
@@ -335,44 +330,43 @@ Partial Public Class HenryPrimmeAcesso
                 If Rele1 Then str = str & "1"
                 If Rele2 Then str = str & "2"
                 If Rele3 Then str = str & "3"
-                s = str
-                Return s
+                Return str
             End If
         End Function
 
         Public Shared Function Parse(ByVal s As String) As sConfigEntradaDig
-            Dim s2 As New sConfigEntradaDig
+            Dim ConfigEntradaDig As New sConfigEntradaDig
             Dim valores() As String = s.Split("}")
-            s2.Configuracao = ConfiguracoesEntradasDig.Desabilitado
+            ConfigEntradaDig.Configuracao = ConfiguracoesEntradasDig.Desabilitado
             If valores(0) <> "D" Then
                 Select Case valores(0)
 
                     Case "A"
-                        s2.Configuracao = ConfiguracoesEntradasDig.Alarme
+                        ConfigEntradaDig.Configuracao = ConfiguracoesEntradasDig.Alarme
                     Case "B"
-                        s2.Configuracao = ConfiguracoesEntradasDig.Botao
+                        ConfigEntradaDig.Configuracao = ConfiguracoesEntradasDig.Botao
                     Case "P"
-                        s2.Configuracao = ConfiguracoesEntradasDig.Porta
+                        ConfigEntradaDig.Configuracao = ConfiguracoesEntradasDig.Porta
                 End Select
 
                 ' On ARGOS only relay 1 is set, and the digits in the text are ignored.
                 If ModeloEquipamento = TiposModelo.ARGOS Then
-                    s2.Rele1 = True
+                    ConfigEntradaDig.Rele1 = True
                 ElseIf valores.Length > 1 Then
                     For Each c As Char In valores(1).ToCharArray
                         If (c = "1"c) Then
-                            s2.Rele1 = True
+                            ConfigEntradaDig.Rele1 = True
                         End If
                         If (c = "2"c) Then
-                            s2.Rele2 = True
+                            ConfigEntradaDig.Rele2 = True
                         End If
                         If (c = "3"c) Then
-                            s2.Rele3 = True
+                            ConfigEntradaDig.Rele3 = True
                         End If
                     Next
                 End If
             End If
-            Return s2
+            Return ConfigEntradaDig
         End Function
     End Structure
 

@@ -444,7 +444,7 @@ Partial Public Class HenryPrimmeAcesso
     ''' Never throws for scanner problems. Every outcome comes back in the returned TemplateScanner
     ''' through Falha and MensagemFalha.
     ''' </summary>
-    Public Function CapturaScannerSuprema(ByVal qualidadeMinina As Integer, ByVal detectarCentro As Boolean, Optional ByVal templateComparar() As Byte = Nothing) As TemplateScanner
+    Public Function CapturaScannerSuprema(ByVal qualidadeMinima As Integer, ByVal detectarCentro As Boolean, Optional ByVal templateComparar() As Byte = Nothing) As TemplateScanner
         Dim template As New TemplateScanner
         Dim ImageBuffer As Bitmap = Nothing
         Dim bufferLen As Integer
@@ -488,16 +488,16 @@ Partial Public Class HenryPrimmeAcesso
                 ElseIf template.Template Is Nothing Then
                     template.Falha = True
                     template.MensagemFalha = Traducao.TraduzPalavra("Houve um erro ao capturar a digital", False, False)
-                ElseIf template.Qualidade < qualidadeMinina Then
+                ElseIf template.Qualidade < qualidadeMinima Then
                     template.Falha = True
                     template.MensagemFalha = Traducao.TraduzPalavra("A imagem capturada não é de boa qualidade. Por favor, tente posicionar o dedo no centro do scanner", False, False)
                 ElseIf Not IsNothing(templateComparar) Then
-                    Dim idDigDeFora As Boolean
-                    ' idDigDeFora stays False when the two templates do not match, and that
+                    Dim digitaisConferem As Boolean
+                    ' digitaisConferem stays False when the two templates do not match, and that
                     ' becomes a failure.
-                    mMatcher.Verify(templateComparar, templateComparar.Length, template.Template, template.Template.Length, idDigDeFora)
+                    mMatcher.Verify(templateComparar, templateComparar.Length, template.Template, template.Template.Length, digitaisConferem)
 
-                    If idDigDeFora = False Then
+                    If digitaisConferem = False Then
                         template.Falha = True
                         template.MensagemFalha = Traducao.TraduzPalavra("Digital não é semelhante à última informada", False, False)
                     End If

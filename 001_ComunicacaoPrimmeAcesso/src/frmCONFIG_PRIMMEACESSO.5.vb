@@ -351,8 +351,8 @@ Partial Public Class frmCONFIG_PRIMMEACESSO
     ''' The keyboard combo gets a reduced copy.
     ''' </summary>
     Private Sub PreencherSentidoComboLeitoras(tiposDirecao As Dictionary(Of HenryPrimmeAcesso.TiposDirecoes, String))
-        ' BindSource será usado para filtrar os sentidos das Leitoras
-        ' Só usaremos o BindSource para os combos cboSENTIDO , os outros estão escondidos e não serão filtrados
+        ' BindingSource será usado para filtrar os sentidos das Leitoras
+        ' Só usaremos o BindingSource para os combos cboSENTIDO , os outros estão escondidos e não serão filtrados
         cboSENTIDO1.DataSource = New BindingSource(tiposDirecao, Nothing)
         cboSENTIDO2.DataSource = New BindingSource(tiposDirecao, Nothing)
         cboSENTIDO_BIOMETRICO.DataSource = New BindingSource(tiposDirecao, Nothing)

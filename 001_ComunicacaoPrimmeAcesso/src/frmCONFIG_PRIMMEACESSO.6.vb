@@ -13,31 +13,31 @@ Partial Public Class frmCONFIG_PRIMMEACESSO
 
         ' True for every model except PRIMMESF, including ARGOS. Most of the model rules below
         ' combine this flag with usaAud.
-        Dim primmeAcessoF As Boolean = configuracao.Modelo <> HenryPrimmeAcesso.TiposModelo.PRIMMESF
+        Dim naoEhPrimmeSF As Boolean = configuracao.Modelo <> HenryPrimmeAcesso.TiposModelo.PRIMMESF
 
         'Argos não tem Aud
         Dim usaAud As Boolean =
             configuracao.Modelo <> HenryPrimmeAcesso.TiposModelo.ARGOS
 
         ' The translated word is used as a prefix, giving items such as "Relé 1".
-        Dim rele1 As String = Traducao.TraduzPalavra("Relé", False, False)
+        Dim textoRele As String = Traducao.TraduzPalavra("Relé", False, False)
 
 
         ' Rebuilt on every load because a previous ARGOS load leaves only one item. SetItemChecked
         ' below uses indices 0 to 2 for relays 1 to 3.
         With clstSENSOR1.Items
             .Clear()
-            .Add(rele1 & " 1")
-            .Add(rele1 & " 2")
-            .Add(rele1 & " 3")
+            .Add(textoRele & " 1")
+            .Add(textoRele & " 2")
+            .Add(textoRele & " 3")
         End With
 
 
         With clstSENSOR2.Items
             .Clear()
-            .Add(rele1 & " 1")
-            .Add(rele1 & " 2")
-            .Add(rele1 & " 3")
+            .Add(textoRele & " 1")
+            .Add(textoRele & " 2")
+            .Add(textoRele & " 3")
         End With
 
         ' Detached so selecting the stored model does not run the model-change handler in the
@@ -132,7 +132,7 @@ Partial Public Class frmCONFIG_PRIMMEACESSO
 
         ' Only PRIMMESF has inputs 3 and 4. The Contains checks stop a page being added twice
         ' across repeated loads. A re-added page goes to the end of the tab collection.
-        If primmeAcessoF Then
+        If naoEhPrimmeSF Then
             tbcSENSORES.TabPages.Remove(tbpSENSOR3)
             tbcSENSORES.TabPages.Remove(tbpSENSOR4)
         Else
@@ -244,28 +244,28 @@ Partial Public Class frmCONFIG_PRIMMEACESSO
 
         ' These four overwrite the settings made above, so the later line wins. For PRIMMESF,
         ' nudVOLUME is first enabled by usaAud and then disabled here.
-        nudVOLUME.Enabled = usaAud AndAlso primmeAcessoF
-        chkBEEP_TECLADO.Enabled = usaAud AndAlso primmeAcessoF
-        cboLAYOUT_TECLADO.Enabled = usaAud AndAlso primmeAcessoF
-        chkCRIPTOGRAFIA.Enabled = usaAud AndAlso primmeAcessoF
+        nudVOLUME.Enabled = usaAud AndAlso naoEhPrimmeSF
+        chkBEEP_TECLADO.Enabled = usaAud AndAlso naoEhPrimmeSF
+        cboLAYOUT_TECLADO.Enabled = usaAud AndAlso naoEhPrimmeSF
+        chkCRIPTOGRAFIA.Enabled = usaAud AndAlso naoEhPrimmeSF
         ' These are hidden rather than disabled, unlike the Enabled rules above.
-        chkCONTROLAR_HORARIOS.Visible = primmeAcessoF
-        chkCONTROLAR_VALIDADE.Visible = primmeAcessoF
-        chkCADASTRO_AUTOMATICO.Visible = primmeAcessoF
-        chkMENU.Enabled = (primmeAcessoF)
+        chkCONTROLAR_HORARIOS.Visible = naoEhPrimmeSF
+        chkCONTROLAR_VALIDADE.Visible = naoEhPrimmeSF
+        chkCADASTRO_AUTOMATICO.Visible = naoEhPrimmeSF
+        chkMENU.Enabled = (naoEhPrimmeSF)
 
         ' PRIMMESF always shows the menu as checked, and the box is disabled above so it cannot be
         ' changed.
-        If Not primmeAcessoF Then
+        If Not naoEhPrimmeSF Then
             chkMENU.Checked = True
         End If
 
-        cboTAMPER.Enabled = primmeAcessoF
-        chkARMAZENAMENTO_CICLICO.Enabled = primmeAcessoF
-        trkBIO_MIN_QUALIDADE.Enabled = primmeAcessoF
+        cboTAMPER.Enabled = naoEhPrimmeSF
+        chkARMAZENAMENTO_CICLICO.Enabled = naoEhPrimmeSF
+        trkBIO_MIN_QUALIDADE.Enabled = naoEhPrimmeSF
 
         ' The index tab is shown only for ARGOS and PRIMMESF. Every other model removes it.
-        If usaAud And primmeAcessoF Then
+        If usaAud And naoEhPrimmeSF Then
             tcCONFIGS.TabPages.Remove(tabINDICE)
         Else
             If Not tcCONFIGS.TabPages.Contains(tabINDICE) Then

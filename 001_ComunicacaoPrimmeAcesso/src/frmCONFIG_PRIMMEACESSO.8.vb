@@ -372,7 +372,7 @@ Partial Public Class frmCONFIG_PRIMMEACESSO
 
     Private Sub cboMEN_ENT_L1_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles cboMEN_ENT_L1.SelectedIndexChanged
         ' Only value 2 enables the free text. Any other value clears it.
-        txtMEN_ENT_L1.Enabled = CByte(cboMEN_ENT_L1.SelectedValue) = CByte(2)
+        txtMEN_ENT_L1.Enabled = CByte(cboMEN_ENT_L1.SelectedValue) = CByte(HenryPrimmeAcesso.TipoMensagensPadrao.Personalizada)
 
         If Not txtMEN_ENT_L1.Enabled Then
             txtMEN_ENT_L1.Text = String.Empty
@@ -383,7 +383,7 @@ Partial Public Class frmCONFIG_PRIMMEACESSO
     End Sub
 
     Private Sub cboMEN_ENT_L2_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles cboMEN_ENT_L2.SelectedIndexChanged
-        txtMEN_ENT_L2.Enabled = CByte(cboMEN_ENT_L2.SelectedValue) = CByte(2)
+        txtMEN_ENT_L2.Enabled = CByte(cboMEN_ENT_L2.SelectedValue) = CByte(HenryPrimmeAcesso.TipoMensagensPadrao.Personalizada)
 
         If Not txtMEN_ENT_L2.Enabled Then
             txtMEN_ENT_L2.Text = String.Empty
@@ -395,12 +395,12 @@ Partial Public Class frmCONFIG_PRIMMEACESSO
 
     Private Sub cboMEN_SAI_L1_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles cboMEN_SAI_L1.SelectedIndexChanged
         ' Unlike the entry lines, the text is kept when the field is disabled.
-        txtMEN_SAI_L1.Enabled = CByte(cboMEN_SAI_L1.SelectedValue) = CByte(2)
+        txtMEN_SAI_L1.Enabled = CByte(cboMEN_SAI_L1.SelectedValue) = CByte(HenryPrimmeAcesso.TipoMensagensPadrao.Personalizada)
         alterou_dados = True
     End Sub
 
     Private Sub cboMEN_SAI_L2_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles cboMEN_SAI_L2.SelectedIndexChanged
-        txtMEN_SAI_L2.Enabled = CByte(cboMEN_SAI_L2.SelectedValue) = CByte(2)
+        txtMEN_SAI_L2.Enabled = CByte(cboMEN_SAI_L2.SelectedValue) = CByte(HenryPrimmeAcesso.TipoMensagensPadrao.Personalizada)
         alterou_dados = True
     End Sub
 
@@ -577,7 +577,7 @@ Partial Public Class frmCONFIG_PRIMMEACESSO
                 ' The device returns entry and exit totals joined by "}". For example,
                 ' "120}98" gives 120 entries and 98 exits. Without a "}", only the entry row
                 ' is added.
-                Dim dados() As String = retorno.ToString.Split("}"c)
+                Dim dados() As String = retorno.Split("}"c)
 
                 dtStatus.Rows.Add(Traducao.TraduzPalavra("Total Eventos Entrada"), dados(0))
                 If dados.Length > 1 Then

@@ -423,7 +423,7 @@ Public Class frmENVIAR
     Me.pnlSELECIONAR_DRIVE.Visible = False
 
     'Verificar se modelo é de SF
-    If CInt(RetornaValorConfig("Modelo")) = 5 Then
+    If CInt(RetornaValorConfig("Modelo")) = HenryPrimmeAcesso.TiposModelo.PRIMMESF Then
       _caminhoArquivo = Me.cboDRIVE.SelectedValue.ToString & RetornarNomeArquivoDados(True)
     Else
       _caminhoArquivo = RetornarDiretorioArquivosPenDrive(Me.cboDRIVE.SelectedValue.ToString) & RetornarNomeArquivoDados(False)
@@ -460,7 +460,7 @@ Public Class frmENVIAR
     Using sf As New SaveFileDialog
 
       sf.Filter = Traducao.TraduzPalavra("Arquivos Texto", False, False) & " (*.txt)|*.txt|" & Traducao.TraduzPalavra("Todos os arquivos", False, False) & " (*.*)|*.*"
-      sf.FileName = RetornarNomeArquivoDados(CInt(RetornaValorConfig("Modelo")) = 5)
+      sf.FileName = RetornarNomeArquivoDados(CInt(RetornaValorConfig("Modelo")) = HenryPrimmeAcesso.TiposModelo.PRIMMESF)
 
       If sf.ShowDialog = Windows.Forms.DialogResult.OK Then caminho = sf.FileName
     End Using

@@ -369,7 +369,7 @@ Module modPRINCIPAL
         Dim str As New System.Text.StringBuilder
         SO_NUMEROS = campo.ToString
         For i As Integer = 0 To SO_NUMEROS.Length - 1
-            If Char.IsNumber(CChar(SO_NUMEROS.Chars(i))) Then
+            If Char.IsNumber(SO_NUMEROS.Chars(i)) Then
                 str.Append(SO_NUMEROS.Chars(i))
             End If
         Next
