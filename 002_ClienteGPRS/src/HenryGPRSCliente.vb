@@ -10,7 +10,7 @@ Public Class HenryGPRSCliente
 
     Private _scf As System.ServiceModel.DuplexChannelFactory(Of IServidorComunicacao)
     Private _esperandoResposta As Boolean
-    Private _timeoutResposta As Date
+    Private _ultimaAtividade As Date
     Private _lockFimComu As New Object()
 
     Private Class ComunicacaoCallback
@@ -63,7 +63,7 @@ Public Class HenryGPRSCliente
     Private Function AbrirCanal() As IServidorComunicacao
         Dim config As New Dados()
 
-        Dim servidor As String = config.LerConfig("IPServidor")
+        Dim servidor As String = config.LerConfig(Online.CONFIG_IP_SERVIDOR)
         If servidor = "" Then servidor = "localhost"
 
         Dim nb As New System.ServiceModel.NetTcpBinding(System.ServiceModel.SecurityMode.None)
@@ -82,7 +82,7 @@ Public Class HenryGPRSCliente
 
     Private Sub FecharCanal()
         Try
-            DirectCast(_scf, System.ServiceModel.ICommunicationObject).Close()
+            _scf.Close()
         Catch ex As Exception
 
         End Try
@@ -107,7 +107,7 @@ Public Class HenryGPRSCliente
     End Sub
 
     Private Sub OnProgresso(ByVal Mensagem As String, ByVal Atual As Integer, ByVal Total As Integer)
-        _timeoutResposta = Now
+        _ultimaAtividade = Now
 
         RaiseEvent Progresso(Mensagem, Atual, Total)
     End Sub
@@ -366,10 +366,10 @@ Public Class HenryGPRSCliente
     End Sub
 
     Private Sub ThreadMonitorarResposta()
-        _timeoutResposta = Now
+        _ultimaAtividade = Now
 
         Do While EsperandoResposta
-            If (Now - _timeoutResposta).TotalMinutes > 15 Then
+            If (Now - _ultimaAtividade).TotalMinutes > 15 Then
                 OnFimComunicacao(New RespostaComunicacao() With {.Erro = True, .Mensagem = "Não foi possível receber a resposta do servidor"}, Nothing)
                 Exit Do
             End If

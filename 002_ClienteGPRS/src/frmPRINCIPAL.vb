@@ -240,7 +240,7 @@ Public Class frmPRINCIPAL
         Dim _validadeInicio As DateTime
         Dim _validadeFim As DateTime
         Dim _verificarDigital As Boolean
-        Dim _equipamento As Integer
+        Dim _codigoHorario As Integer
         Dim _master As Boolean
         Dim _visitante As Boolean
         Dim _horario As Date
@@ -284,7 +284,7 @@ Public Class frmPRINCIPAL
                     ' ddMMyy validity dates; 36 master; 37 visitor.
                     _matricula = _registro.Substring(0, 20)
                     ' This number goes into the "horario" column of _pessoas.
-                    _equipamento = CInt(_registro.Substring(20, 3))
+                    _codigoHorario = CInt(_registro.Substring(20, 3))
                     _verificarDigital = _registro.Substring(23, 1) = "1"
                     ' Twelve zeros means no validity period.
                     If _registro.Substring(24, 12) = "000000000000" Then
@@ -299,7 +299,7 @@ Public Class frmPRINCIPAL
                     End If
                     _master = _registro.Substring(36, 1) = "1"
                     _visitante = _registro.Substring(37, 1) = "1"
-                    _pessoas.Rows.Add(_matricula, _equipamento, _verificarDigital, _validadeInicio, _validadeFim, _master, _visitante)
+                    _pessoas.Rows.Add(_matricula, _codigoHorario, _verificarDigital, _validadeInicio, _validadeFim, _master, _visitante)
                 End If
             Loop
         End Using
