@@ -836,8 +836,8 @@ Public Class BiometriaGalnelia
         If Not m_listandoScanners Then
 
             'inicia ou finaliza captura
-            Dim threadDisplay As New Thread(Sub() RaiseEvent MudouEstadoConexao(Me.RetornarCodigoEquipamentoSecBio, se.StatusEventType = StatusEventType.SENSOR_PLUG))
-            threadDisplay.Start()
+            Dim threadEstadoConexao As New Thread(Sub() RaiseEvent MudouEstadoConexao(Me.RetornarCodigoEquipamentoSecBio, se.StatusEventType = StatusEventType.SENSOR_PLUG))
+            threadEstadoConexao.Start()
 
             If se.StatusEventType = StatusEventType.SENSOR_PLUG Then
                 m_griauleCore.StartCapture(source)
@@ -889,16 +889,16 @@ Public Class BiometriaGalnelia
 
     Private Function CriaCanalComunicacaoOnline() As IServidorComunicacao
 
-        Dim servidor As String = m_consultas.LerConfig("IPServidor")
-        Dim portaTcp As New System.ServiceModel.NetTcpBinding
-        portaTcp.Security.Mode = SecurityMode.None
-        portaTcp.OpenTimeout = New TimeSpan(0, 0, 2)
-        portaTcp.ReceiveTimeout = New TimeSpan(0, 1, 0)
-        portaTcp.SendTimeout = New TimeSpan(0, 1, 0)
-        portaTcp.MaxBufferSize = 1024 * 1024
-        portaTcp.MaxReceivedMessageSize = portaTcp.MaxBufferSize
-        portaTcp.ReaderQuotas.MaxArrayLength = portaTcp.MaxBufferSize
-        m_canalFactory = New DuplexChannelFactory(Of IServidorComunicacao)(New ComunicacaoCallback, portaTcp, "net.tcp://" & servidor)
+        Dim servidor As String = m_consultas.LerConfig(Online.CONFIG_IP_SERVIDOR)
+        Dim bindingTcp As New System.ServiceModel.NetTcpBinding
+        bindingTcp.Security.Mode = SecurityMode.None
+        bindingTcp.OpenTimeout = New TimeSpan(0, 0, 2)
+        bindingTcp.ReceiveTimeout = New TimeSpan(0, 1, 0)
+        bindingTcp.SendTimeout = New TimeSpan(0, 1, 0)
+        bindingTcp.MaxBufferSize = 1024 * 1024
+        bindingTcp.MaxReceivedMessageSize = bindingTcp.MaxBufferSize
+        bindingTcp.ReaderQuotas.MaxArrayLength = bindingTcp.MaxBufferSize
+        m_canalFactory = New DuplexChannelFactory(Of IServidorComunicacao)(New ComunicacaoCallback, bindingTcp, "net.tcp://" & servidor)
         Return m_canalFactory.CreateChannel
 
     End Function
@@ -991,8 +991,7 @@ Public Class BiometriaGalnelia
     Private Function RetornarConfiguracaoSecBio() As String
 
         If Not ServicoRodando() Then
-            Dim r As String = RetornarConfiguracao()
-            Return r
+            Return RetornarConfiguracao()
         End If
 
         Dim resultado As String = ""
@@ -1035,7 +1034,7 @@ Public Class BiometriaGalnelia
     End Function
 
     Private Function ServicoRodando() As Boolean
-        Dim rodando As Boolean = m_consultas.LerConfig("RodandoOnline").Equals("True")
+        Dim rodando As Boolean = m_consultas.LerConfig(Online.RODANDO_SERVICO).Equals("True")
         If rodando Then Return True
         Return False
     End Function
@@ -1044,15 +1043,13 @@ Public Class BiometriaGalnelia
 
     Public Function CapturaUma(Optional ByVal TemplateComparar As Byte() = Nothing) As TemplateScanner
 
-        Dim idEquipmento As Integer = RetornaIdEquipamentoSecBio()
+        Dim idEquipamento As Integer = RetornaIdEquipamentoSecBio()
 
         If TemplateComparar Is Nothing Then
             m_fazerCadastramentoDigital = True
         End If
 
-        Dim dadosTemplate = CapturaDigitalSecBio(TemplateComparar)
-
-        Return dadosTemplate
+        Return CapturaDigitalSecBio(TemplateComparar)
 
     End Function
 

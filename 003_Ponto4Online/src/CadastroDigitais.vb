@@ -56,17 +56,17 @@ Public Class CadastroDigitais
             Dim Tabela As DataTable
             Tabela = Conn.RetornaTabela("SELECT * FROM funcionarios_digitais WHERE ID = " & DigitalID, 0)
 
-            Dim Entrou As Boolean
+            Dim Encontrou As Boolean
             If (Tabela.Rows.Count <> 0) Then
                 Dim Dr As DataRow
                 Dr = Tabela.Rows(0)
                 LoadData(Dr, DadosDigital)
-                Entrou = True
+                Encontrou = True
                 Tabela.Dispose()
             Else
-                Entrou = False
+                Encontrou = False
             End If
-            Return Entrou
+            Return Encontrou
         Catch x As Exception
             Throw
         End Try
@@ -79,15 +79,15 @@ Public Class CadastroDigitais
         Return If(biometria = 6, CByte(0), CByte(6))
     End Function
 
-    Private Sub LoadData(ByRef linha As DataRow, ByRef Data As CadastroDigitais.stDigital)
+    Private Sub LoadData(ByRef linha As DataRow, ByRef dadosDigital As CadastroDigitais.stDigital)
         With linha
-            Data.ID = .Item("id")
-            If Not IsDBNull(.Item("funcionario_id")) Then Data.FuncionarioID = .Item("funcionario_id")
-            Data.Template = .Item("template")
-            Data.Dedo = .Item("dedo")
-            Data.Master = .Item("master")
+            dadosDigital.ID = .Item("id")
+            If Not IsDBNull(.Item("funcionario_id")) Then dadosDigital.FuncionarioID = .Item("funcionario_id")
+            dadosDigital.Template = .Item("template")
+            dadosDigital.Dedo = .Item("dedo")
+            dadosDigital.Master = .Item("master")
             If Not IsDBNull(.Item("tipo_biometria")) Then
-                Data.TipoBiometria = .Item("tipo_biometria")
+                dadosDigital.TipoBiometria = .Item("tipo_biometria")
             End If
         End With
     End Sub

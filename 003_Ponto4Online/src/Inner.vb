@@ -925,7 +925,7 @@ Friend Class Inner
                         Try
                         Select Case estado(i)
                             Case EstadoOnline.Conectar
-                                If Ping(Integer.Parse(lstInners(i).codigo)) = 0 Then
+                                If Ping(Integer.Parse(lstInners(i).codigo)) = RET_COMANDO_OK Then
                                     RaiseEvent MudouEstado(lstInners(i).codigo, EstadoOnline.ConfigurarOff)
                                     estado(i) = EstadoOnline.ConfigurarOff
                                 End If
@@ -952,7 +952,7 @@ Friend Class Inner
                             Case EstadoOnline.EnviarMensagem
                                 ' The default on-line message is sent empty, with ExibirData set
                                 ' to 1.
-                                If EnviarMensagemPadraoOnLine(Integer.Parse(lstInners(i).codigo), 1, "") = 0 Then
+                                If EnviarMensagemPadraoOnLine(Integer.Parse(lstInners(i).codigo), 1, "") = RET_COMANDO_OK Then
                                     RaiseEvent MudouEstado(lstInners(i).codigo, EstadoOnline.ConfigurarFormasEntrada)
                                     estado(i) = EstadoOnline.ConfigurarFormasEntrada
                                 End If
@@ -960,7 +960,7 @@ Friend Class Inner
                                 ' The teclado value goes in as the echo parameter. 10 and 17 must
                                 ' match what ConfigurarModoOnOff sends to
                                 ' DefinirConfiguracaoTecladoOnLine.
-                                If EnviarFormasEntradasOnLine(Integer.Parse(lstInners(i).codigo), lstInners(i).config.digitos, lstInners(i).config.teclado, RetornaFormasEntradas(lstInners(i).config), 10, 17) = 0 Then
+                                If EnviarFormasEntradasOnLine(Integer.Parse(lstInners(i).codigo), lstInners(i).config.digitos, lstInners(i).config.teclado, RetornaFormasEntradas(lstInners(i).config), 10, 17) = RET_COMANDO_OK Then
                                     RaiseEvent MudouEstado(lstInners(i).codigo, EstadoOnline.VerificarDados)
                                     estado(i) = EstadoOnline.VerificarDados
                                 End If
@@ -970,7 +970,7 @@ Friend Class Inner
                                 ' The date and time outputs are literals passed ByRef, so Visual
                                 ' Basic hands the library temporaries and the reading's own time
                                 ' is discarded. A non-zero return means no reading is waiting.
-                                If ReceberDadosOnLine(Integer.Parse(lstInners(i).codigo), Origem, complemento, cartao, 0, 0, 0, 0, 0, 0) = 0 Then
+                                If ReceberDadosOnLine(Integer.Parse(lstInners(i).codigo), Origem, complemento, cartao, 0, 0, 0, 0, 0, 0) = RET_COMANDO_OK Then
                                     Dim msg As String = ""
                                     Dim Rejeitar As Boolean = False
                                     ' These checks run in this order and the first match wins:
@@ -1108,7 +1108,7 @@ Friend Class Inner
                                     ' the first idle pass pings at once.
                                     If (Now - lastcheck(i)).TotalSeconds > 3 Then
                                         lastcheck(i) = Date.Now
-                                        If PingOnLine(Integer.Parse(lstInners(i).codigo)) <> 0 Then
+                                        If PingOnLine(Integer.Parse(lstInners(i).codigo)) <> RET_COMANDO_OK Then
                                             RaiseEvent MudouEstado(lstInners(i).codigo, EstadoOnline.Conectar)
                                             estado(i) = EstadoOnline.Conectar
                                         End If
@@ -1213,14 +1213,14 @@ Friend Class Inner
     Private Function Conectar(equip As sInner) As Boolean
         'tenta conectar ao equipamento
         Dim ret As Byte = DefinirTipoConexao(equip.tipo_comunicacao)
-        If ret <> 0 Then
+        If ret <> RET_COMANDO_OK Then
             Return False
         End If
         ' Any port the library still holds is closed before opening, so a second call does not
         ' find the port already open.
         FecharPortaComunicacao()
         ret = AbrirPortaComunicacao(equip.portacom)
-        If ret <> 0 Then
+        If ret <> RET_COMANDO_OK Then
             Return False
         End If
         Dim inicio As Date = Now
@@ -1230,8 +1230,8 @@ Friend Class Inner
         Do
             ret = Ping(Integer.Parse(equip.codigo))
             decorrido = Now - inicio
-        Loop While decorrido.TotalSeconds <= TIME_OUT And ret <> 0
-        Return (ret = 0)
+        Loop While decorrido.TotalSeconds <= TIME_OUT And ret <> RET_COMANDO_OK
+        Return (ret = RET_COMANDO_OK)
     End Function
     Private Sub Desconectar()
         FecharPortaComunicacao()
@@ -1268,7 +1268,7 @@ Friend Class Inner
         DefinirFuncaoDefaultLeitoresProximidade(equip.config.registro_proximidade)
         ConfigurarWiegandDoisLeitores(equip.config.dois_wiegand, equip.config.exibir_msg_leitor2)
         DefinirNumeroCartaoMaster(equip.config.cracha_master)
-        Return (EnviarConfiguracoes(Integer.Parse(equip.codigo)) = 0)
+        Return (EnviarConfiguracoes(Integer.Parse(equip.codigo)) = RET_COMANDO_OK)
     End Function
     Private Function ColetarOff(equip As sInner) As Boolean
         Dim ret As Byte
@@ -1285,7 +1285,7 @@ Friend Class Inner
             ' collection. Every stored punch is read in one call of ColetarOff, and the cracha
             ' buffer is reused for each one.
             ret = ColetarBilhete(Integer.Parse(equip.codigo), sentido, Dia, mes, ano, hora, minuto, cracha)
-            If ret = 0 Then
+            If ret = RET_COMANDO_OK Then
                 ' Types of 100 and above are reduced by 100, so 111 becomes 11. Only types under
                 ' 12 are kept. Type 11 is recorded as an exit and every other kept type as an
                 ' entry.
@@ -1297,9 +1297,9 @@ Friend Class Inner
                     ' Each part is padded to two digits and joined with slashes, giving day, month
                     ' and a two-digit year. Date.Parse reads the result with the current culture,
                     ' so the day/month order follows that culture.
-                    reg.data = Date.Parse(Dia.ToString("00") & "/" & mes.ToString("00") & "/" & ano.ToString("00").ToString)
+                    reg.data = Date.Parse(Dia.ToString("00") & "/" & mes.ToString("00") & "/" & ano.ToString("00"))
                     ' Hour 7 and minute 5 give "07:05".
-                    reg.hora = hora.ToString("00") & ":" & minuto.ToString("00").ToString
+                    reg.hora = hora.ToString("00") & ":" & minuto.ToString("00")
                     ' Only the first 16 characters are kept. Card text shorter than 16 characters
                     ' is kept whole.
                     reg.cracha = cracha.ToString.Substring(0, Math.Min(16, cracha.Length))
@@ -1308,7 +1308,7 @@ Friend Class Inner
                     reg = Nothing
                 End If
             End If
-        Loop While ret = 0
+        Loop While ret = RET_COMANDO_OK
         ' The event is raised once with all kept punches, and only when at least one was kept.
         If lst.Count > 0 Then
             RaiseEvent RegistrosOff(equip.codigo, lst)
@@ -1334,7 +1334,7 @@ Friend Class Inner
         ' entry forms disagree.
         DefinirConfiguracaoTecladoOnLine(equip.config.digitos, equip.config.teclado, 10, 17)
         DefinirEntradasMudancaOnLine(RetornaFormasEntradas(equip.config))
-        Return (EnviarConfiguracoesMudancaAutomaticaOnLineOffLine(Integer.Parse(equip.codigo)) = 0)
+        Return (EnviarConfiguracoesMudancaAutomaticaOnLineOffLine(Integer.Parse(equip.codigo)) = RET_COMANDO_OK)
     End Function
     ''' <summary>
     ''' Maps keyboard, readers and fingerprint use to one entry-form code. Teclado 1 with leitor1

@@ -412,7 +412,7 @@ Public Class Online
         Dim RegistroPendente As Boolean
         Dim resposta As sResposta
         resposta = New sResposta
-        Dim indiceEquipamento As Integer = RetornaIndiceEquipamento(equipamento.ToString)
+        Dim indiceEquipamento As Integer = RetornaIndiceEquipamento(equipamento)
 
         If usar_datahora_equips = False Then
             datahora = Date.Now
@@ -652,7 +652,7 @@ Public Class Online
         Dim Porta As Integer = 3000
         Dim PortaSerial As Integer
         Dim ManterSincronizado As Boolean = False
-        Dim CodigoEquips As String
+        Dim IndiceEquip As String
 
         If oKernel Is Nothing Then
             oKernel = New Kernel7x.Alternativo
@@ -741,13 +741,13 @@ Public Class Online
         If JaExisteNaLista Then
             Dim indice As Integer = RetornaIndiceEquipamento(dr.Item("codigo").ToString)
             equipamentos(indice) = NEquip
-            CodigoEquips = indice
+            IndiceEquip = indice
         Else
             equipamentos.Add(NEquip)
-            CodigoEquips = (equipamentos.Count - 1)
+            IndiceEquip = (equipamentos.Count - 1)
         End If
 
-        AvisoComunicacao(CInt(CodigoEquips))
+        AvisoComunicacao(CInt(IndiceEquip))
 
     End Sub
 
@@ -844,7 +844,7 @@ Public Class Online
 
             If Tipo = Inner.TipoRegistroOnline.Giro Then
                 Dim tipoC As Char = " "c
-                If Tipo <> 0 Then
+                If Tipo <> Inner.TipoRegistroOnline.Indefinido Then
                     If Tipo = Inner.TipoRegistroOnline.Saida Then
                         tipoC = "S"c
                     Else
@@ -1130,9 +1130,9 @@ Public Class Online
 
     Private Sub TestaConexaoBanco()
 
-        Dim TentouVezes As Integer = 10
+        Dim MaximoTentativas As Integer = 10
 
-        For Tentativas As Integer = 1 To TentouVezes
+        For Tentativas As Integer = 1 To MaximoTentativas
             Try
                 If oPonto4.Inicializar(True) Then
                     Exit For
@@ -1143,7 +1143,7 @@ Public Class Online
                     End If
                 End If
             Catch ex As Exception
-                If Tentativas = TentouVezes Then
+                If Tentativas = MaximoTentativas Then
                     Throw
                 Else
                     Thread.Sleep(5000)
@@ -1166,8 +1166,8 @@ Public Class Online
             End Try
         Next
 
-        For Each contesto As String In listaErroContexto
-            s_listaContexto.Remove(contesto)
+        For Each chaveContexto As String In listaErroContexto
+            s_listaContexto.Remove(chaveContexto)
         Next
 
     End Sub
@@ -1407,7 +1407,7 @@ Public Class Online
             Return True
         End If
 
-        Dim tempoExpira As DateTime = Now
+        Dim inicioEspera As DateTime = Now
         Dim minutos As Double
 
         While Not equipamentos(IndiceEquipamento).Conectado
@@ -1416,7 +1416,7 @@ Public Class Online
                 Return True
             End If
 
-            minutos = (Now - tempoExpira).TotalMinutes
+            minutos = (Now - inicioEspera).TotalMinutes
 
             If minutos >= TIMEOUT_SINCRONIZAR Then
                 Exit While
@@ -1577,7 +1577,7 @@ Public Class Online
 
             Dim totalPessoas As Integer = 0
             Dim totalPeriodo As Integer = 0
-            Dim PeriodosConf As Integer = 0
+            Dim totalHorarios As Integer = 0
             Dim HorariosConf As Integer = 0
 
             oKernel.BeginLargeTransfer(equipamentos(index).ThreadIndex)
@@ -1638,7 +1638,7 @@ Public Class Online
                     Return retorno
                 End If
 
-                PeriodosConf += 1
+                totalHorarios += 1
             Next
 
             InformaProgresso(String.Format("Enviando {0} funcionário(s)", totalPessoas), 0, 0)
@@ -1693,7 +1693,7 @@ Public Class Online
 
                 Else
 
-                    InformaProgresso(String.Format("Enviando {0} horário(s)", PeriodosConf), 0, 0)
+                    InformaProgresso(String.Format("Enviando {0} horário(s)", totalHorarios), 0, 0)
 
                     _tentativasGprs = 0
 

@@ -87,8 +87,8 @@ Class TCP
     End Sub
 
     Public Shared Function RetornaIPLocal() As String
-        Dim str1 As String = ""
-        Dim IPAddress() As IPAddress
+        Dim ipEncontrado As String = ""
+        Dim enderecos() As IPAddress
         Dim StrHostName As String
         Dim I As Integer
         '-----------------------------------------------------------------------
@@ -99,22 +99,22 @@ Class TCP
 
             '-----------------------------------------------------------------------
             'Carrega IP's
-            IPAddress = Dns.GetHostAddresses(StrHostName)
+            enderecos = Dns.GetHostAddresses(StrHostName)
 
             '-----------------------------------------------------------------------
             'Filtra somente o IP
-            For I = 0 To IPAddress.Length - 1
+            For I = 0 To enderecos.Length - 1
                 ' Only dotted IPv4 text matches, so IPv6 addresses are skipped. The function
                 ' returns "" when nothing matches or the lookup fails.
-                If System.Text.RegularExpressions.Regex.Match(IPAddress(I).ToString, "\b\d{1,3}\.\d{1,3}\.\d{1,3}\.\d{1,3}\b").Length <> 0 Then
-                    str1 = IPAddress(I).ToString
+                If System.Text.RegularExpressions.Regex.Match(enderecos(I).ToString, "\b\d{1,3}\.\d{1,3}\.\d{1,3}\.\d{1,3}\b").Length <> 0 Then
+                    ipEncontrado = enderecos(I).ToString
                     Exit For
                 End If
             Next
 
             '-----------------------------------------------------------------------
             'Retorna 1° IP encontrado
-            Return str1
+            Return ipEncontrado
         Catch ex As Exception
             Return ""
         End Try

@@ -287,7 +287,7 @@ Public Class WatchCommOnline
         Dim conexao As Boolean
         ' MinValue makes the status check, the connection test and the MRP inquiry all run on the
         ' first pass.
-        Dim ultRegistro As DateTime = DateTime.MinValue
+        Dim ultTesteConexao As DateTime = DateTime.MinValue
         Dim ultStatus As DateTime = DateTime.MinValue
         Dim ultGetMRP As DateTime = DateTime.MinValue
         Dim mrpRecords() As MRPRecord = Nothing
@@ -341,11 +341,11 @@ Public Class WatchCommOnline
                     ultStatus = DateTime.Now
                 End If
 
-                If DateTime.Now.Subtract(ultRegistro).TotalSeconds > 3 Then
+                If DateTime.Now.Subtract(ultTesteConexao).TotalSeconds > 3 Then
 
                     conexao = m_interfaceComunicacao.TestarConexao()
 
-                    ultRegistro = DateTime.Now
+                    ultTesteConexao = DateTime.Now
                 End If
 
                 ' With the default setting, records are requested every 10 seconds.

@@ -51,7 +51,7 @@ Namespace Comunicacao
             ' not end this one immediately.
             deveCancelarSincronia = False
             Desconectar()
-            listenerTcp = New TcpListener(New IPAddress(0L), porta)
+            listenerTcp = New TcpListener(IPAddress.Any, porta)
             Try
                 listenerTcp.Start()
                 ' The accept is asynchronous and ConnectCallback sets estaConectado. The wait
@@ -112,23 +112,23 @@ Namespace Comunicacao
         End Function
 
         Public Function EnviarDados(ByVal dados() As Byte) As Boolean Implements InterfaceComunicacao.EnviarDados
-            Dim voltar As Boolean = False
+            Dim enviou As Boolean = False
             ' Same retry rule as the TCP/IP transport: three attempts with 300 ms between
             ' failures.
             For tentativas As Integer = 1 To 3
                 Try
                     streamTcp.Write(dados, 0, dados.Length)
                     streamTcp.Flush()
-                    voltar = True
+                    enviou = True
                 Catch ex As Exception
-                    voltar = False
+                    enviou = False
                     GoTo ProximaTentativa
                 End Try
                 Exit For
 ProximaTentativa:
                 Thread.Sleep(300)
             Next
-            Return voltar
+            Return enviou
         End Function
 
         Public Function ReceberDados(ByRef dados() As Byte, ByVal tamanho As Integer) As Boolean Implements InterfaceComunicacao.ReceberDados

@@ -115,23 +115,23 @@ Namespace Comunicacao
         End Function
 
         Public Function EnviarDados(ByVal dados() As Byte) As Boolean Implements InterfaceComunicacao.EnviarDados
-            Dim voltar As Boolean = False
+            Dim enviou As Boolean = False
             ' Up to three write attempts, with a 300 ms pause after each failure. The first
             ' success leaves the loop, and False means all three attempts threw.
             For tentativas As Integer = 1 To 3
                 Try
                     streamTcp.Write(dados, 0, dados.Length)
                     streamTcp.Flush()
-                    voltar = True
+                    enviou = True
                 Catch ex As Exception
-                    voltar = False
+                    enviou = False
                     GoTo ProximaTentativa
                 End Try
                 Exit For
 ProximaTentativa:
                 Thread.Sleep(300)
             Next
-            Return voltar
+            Return enviou
         End Function
 
         Public Function ReceberDados(ByRef dados() As Byte, ByVal tamanho As Integer) As Boolean Implements InterfaceComunicacao.ReceberDados

@@ -64,7 +64,7 @@ Namespace HenryPrismaPrimme
             If threadOnline IsNot Nothing Then Return
 
             devePararOnline = False
-            threadOnline = New Threading.Thread(AddressOf PoolingOnline)
+            threadOnline = New Threading.Thread(AddressOf MonitorarOnline)
             threadOnline.IsBackground = True
             threadOnline.Start()
         End Sub
@@ -91,18 +91,18 @@ Namespace HenryPrismaPrimme
 
 
         Private Function RetornaInterfaceComunicacao() As Ponto4Online.Comunicacao.InterfaceComunicacao
-            Dim ipEquipamento As String = arquivoConfiguracoes.LerConfiguracao("IPEquipamento")
+            Dim ipEquipamento As String = arquivoConfiguracoes.LerConfiguracao(HenryPrismaPrimmeArquivoConfiguracoes.CFG_IP_EQUIPAMENTO)
             Dim portaTcp As Integer
             ' A missing or invalid port leaves portaTcp at 0.
-            Integer.TryParse(arquivoConfiguracoes.LerConfiguracao("PortaTCP"), portaTcp)
+            Integer.TryParse(arquivoConfiguracoes.LerConfiguracao(HenryPrismaPrimmeArquivoConfiguracoes.CFG_PORTA_TCP), portaTcp)
 
             ' Only the exact text "True" turns ICMP off.
-            Dim desativarIcmp As Boolean = arquivoConfiguracoes.LerConfiguracao("DesativarICMP").Equals("True")
+            Dim desativarIcmp As Boolean = arquivoConfiguracoes.LerConfiguracao(HenryPrismaPrimmeArquivoConfiguracoes.CFG_DESATIVAR_ICMP).Equals("True")
 
             ' The stored text is converted implicitly, so it must hold the numeric value of the
             ' enum.
-            Dim TipoComunicacao As HenryPrismaPrimmeArquivoConfiguracoes.TipoComunicacao = arquivoConfiguracoes.LerConfiguracao("TipoComunicacao")
-            Dim ModoTcp As HenryPrismaPrimmeArquivoConfiguracoes.ModoTcp = arquivoConfiguracoes.LerConfiguracao("ModoTcp")
+            Dim TipoComunicacao As HenryPrismaPrimmeArquivoConfiguracoes.TipoComunicacao = arquivoConfiguracoes.LerConfiguracao(HenryPrismaPrimmeArquivoConfiguracoes.CFG_TIPO_COMUNICACAO)
+            Dim ModoTcp As HenryPrismaPrimmeArquivoConfiguracoes.ModoTcp = arquivoConfiguracoes.LerConfiguracao(HenryPrismaPrimmeArquivoConfiguracoes.CFG_MODO_TCP)
 
             ' GPRS and TCP client mode both use ComunicacaoGSMGPRS with only the port. The IP and
             ' DesativarICMP apply only to ComunicacaoTcpIp.
@@ -113,7 +113,7 @@ Namespace HenryPrismaPrimme
             End If
         End Function
 
-        Private Sub PoolingOnline()
+        Private Sub MonitorarOnline()
             Dim conectou As Boolean = False
             Dim conectouAnterior As Boolean = False
             Dim buffer As String = ""
@@ -213,7 +213,7 @@ Namespace HenryPrismaPrimme
                             ' CInt drops leading zeros, so "000001234" is stored as "1234". The
                             ' NSR is saved before the event is raised, so offline recovery resumes
                             ' after this record.
-                            arquivoConfiguracoes.SalvarConfiguracao("UltimoNSR", CInt(linhaAfd.Substring(0, 9)).ToString())
+                            arquivoConfiguracoes.SalvarConfiguracao(HenryPrismaPrimmeArquivoConfiguracoes.CFG_ULTIMO_NSR, CInt(linhaAfd.Substring(0, 9)).ToString())
                             DispararRecebeuEvento(linhaAfd)
                         End If
                     End If
@@ -236,7 +236,7 @@ Namespace HenryPrismaPrimme
                 Dim linhaAfd As String = resposta(1).Replace(vbCr, "").Replace(vbLf, "")
 
                 If (EhLinhaAfdRegistroPonto(linhaAfd)) Then
-                    arquivoConfiguracoes.SalvarConfiguracao("UltimoNSR", CInt(linhaAfd.Substring(0, 9)).ToString())
+                    arquivoConfiguracoes.SalvarConfiguracao(HenryPrismaPrimmeArquivoConfiguracoes.CFG_ULTIMO_NSR, CInt(linhaAfd.Substring(0, 9)).ToString())
                     DispararRecebeuEvento(linhaAfd)
                     Return True
                 End If
@@ -250,20 +250,20 @@ Namespace HenryPrismaPrimme
         ''' to stop or pause.
         ''' </summary>
         Private Sub TestarRegistrosOffline()
-            Dim registro As Integer
-            Integer.TryParse(arquivoConfiguracoes.LerConfiguracao("UltimoNSR"), registro)
+            Dim nsr As Integer
+            Integer.TryParse(arquivoConfiguracoes.LerConfiguracao(HenryPrismaPrimmeArquivoConfiguracoes.CFG_ULTIMO_NSR), nsr)
 
             Do
                 If devePararOnline OrElse devePausarOnline Then
                     Exit Do
                 End If
 
-                ' ReceberRegistros sets registro to the last NSR in each packet, so this increment
+                ' ReceberRegistros sets nsr to the last NSR in each packet, so this increment
                 ' asks for the next one. If UltimoNSR is 100 and the packet brings 101 to 150, the
                 ' next request starts at 151. When that finds nothing, the decrement below stores
                 ' 150 again.
-                registro += 1
-            Loop While ReceberRegistros(registro, interfaceComunicacao.QuantidadeRegistrosPorPacote)
+                nsr += 1
+            Loop While ReceberRegistros(nsr, interfaceComunicacao.QuantidadeRegistrosPorPacote)
 
             ' While pausing, the flag stays set, so the backlog is read again after
             ' ContinuarOnline.
@@ -271,9 +271,9 @@ Namespace HenryPrismaPrimme
                 deveTestarRegistrosOffline = False
             End If
 
-            registro -= 1
+            nsr -= 1
 
-            arquivoConfiguracoes.SalvarConfiguracao("UltimoNSR", registro.ToString())
+            arquivoConfiguracoes.SalvarConfiguracao(HenryPrismaPrimmeArquivoConfiguracoes.CFG_ULTIMO_NSR, nsr.ToString())
         End Sub
 
         Private Function TestarConexao() As Boolean
@@ -290,14 +290,14 @@ Namespace HenryPrismaPrimme
         End Function
 
         Private Function TestarComandoSimples() As Boolean
-            Dim buffer As String = ""
+            Dim valorStatus As String = ""
 
             ' The status query runs only after a full minute with no incoming data.
             ' VerificarEventoOnline resets this timer whenever data arrives.
             If (Now - dataHoraUltimaComunicacao).TotalMinutes > 1 Then
                 dataHoraUltimaComunicacao = Now
 
-                If (Not ReceberStatusInterno(HenryPrismaPrimmeProtocolo.TiposStatus.QuantidadeRegistrosTotais, buffer)) Then
+                If (Not ReceberStatusInterno(HenryPrismaPrimmeProtocolo.TiposStatus.QuantidadeRegistrosTotais, valorStatus)) Then
                     Return False
                 End If
             End If
@@ -473,13 +473,13 @@ Namespace HenryPrismaPrimme
                 ' The 3-byte header carries the frame length little-endian in bytes 1 and 2, plus
                 ' 2 more bytes to read. For example, bytes 0x10 and 0x01 give 16 + 256 + 2 = 274
                 ' bytes.
-                Dim bytesRecebidos As Integer = buffer(1) + (buffer(2) * 256) + 2
+                Dim bytesReceber As Integer = buffer(1) + (buffer(2) * 256) + 2
 
-                If (bytesRecebidos = 0) Then
+                If (bytesReceber = 0) Then
                     Return False
                 End If
 
-                If (interfaceComunicacao.ReceberDados(dados, bytesRecebidos)) Then
+                If (interfaceComunicacao.ReceberDados(dados, bytesReceber)) Then
                     If (criptografar) Then
                         dados = protocoloComunicacao.AesDescriptografar(dados)
                     End If
@@ -498,7 +498,7 @@ Namespace HenryPrismaPrimme
         ''' </summary>
         ''' <remarks></remarks>
         Private Sub PausarOnline() Implements EquipamentoOnline.PausarOnline
-            ' Returns only after PoolingOnline has seen the flag, so the polling thread must be
+            ' Returns only after MonitorarOnline has seen the flag, so the polling thread must be
             ' running.
             devePausarOnline = True
 
@@ -558,8 +558,8 @@ Namespace HenryPrismaPrimme
         Private Function EnviarChavePrivadaHexa(ByVal modulo() As Byte, ByVal expoente() As Byte) As Boolean
             Dim dado() As Byte = Nothing
 
-            Dim Usuario As String = arquivoConfiguracoes.LerConfiguracao("Usuario")
-            Dim SenhaUsuario As String = arquivoConfiguracoes.LerConfiguracao("SenhaUsuario")
+            Dim Usuario As String = arquivoConfiguracoes.LerConfiguracao(HenryPrismaPrimmeArquivoConfiguracoes.CFG_USUARIO)
+            Dim SenhaUsuario As String = arquivoConfiguracoes.LerConfiguracao(HenryPrismaPrimmeArquivoConfiguracoes.CFG_SENHA_USUARIO)
 
             ' Only the transport result matters. The reply content is not inspected.
             If (Not EnviarComandoPadrao("EA", protocoloComunicacao.MontarBufferEnvioChavePrivada(Usuario, SenhaUsuario, modulo, expoente), dado)) Then Return False
