@@ -428,17 +428,12 @@ Partial Public Class HenryPrimmeAcesso
     ''' <summary>
     ''' envia a data, a hora e o horário de verão para o equipamento
     ''' </summary>
-    Public Function EnviaDataHora(ByRef DadosEquip As stuEQUIPAMENTO) As stuRESPOSTA_OFFLINE
-        Dim DadosDataHora As sDadosDataHora = Nothing
+    Public Function EnviaDataHora(ByRef DadosEquip As stuEQUIPAMENTO, Optional ByVal DadosDataHora As sDadosDataHora = Nothing) As stuRESPOSTA_OFFLINE
         Dim MontaComando As StringBuilder
         Dim DadosLeitura As sDadosLeitura
-        Dim ConfigsEquip As sDadosConfigs = RetornaConfigArquivo(DadosEquip.Config)
 
-        DadosDataHora.VeraoInicio = ConfigsEquip.HorariosVerao.VeraoInicio
-        DadosDataHora.VeraoFim = ConfigsEquip.HorariosVerao.VeraoFim
-        ConfigsEquip = Nothing
-
-        ' The PC's local clock at the time of the call is what gets sent.
+        ' The daylight-saving dates are the caller's; the PC's local clock at the time of the call
+        ' is what gets sent.
         DadosDataHora.DataHora = Now
 
         MontaComando = New StringBuilder

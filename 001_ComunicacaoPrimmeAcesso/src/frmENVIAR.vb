@@ -183,7 +183,7 @@ Public Class frmENVIAR
       ' third one, and the first success leaves the loop at once.
       Dim tentativas = 1
       Do
-        resp = Me.objPRIMME.EnviaDataHora(Me.dadosEquipamento)
+        resp = Me.objPRIMME.EnviaDataHora(Me.dadosEquipamento, dataEnviar)
 
         If resp.ErroComunicacao Then
           Me.objPRIMME.EsperaTentativaComunicacao()

@@ -20,6 +20,8 @@ Partial Public Class Terminal
     Public ReadOnly Configuracao As New Dictionary(Of String, String)
     Public Mensagens As String() = {"3", "", "5", "", "3", "", "5", ""}
     Public DiferencaRelogio As TimeSpan
+    ''' <summary>Início e fim do horário de verão do último EH, "dd/MM/yy]dd/MM/yy".</summary>
+    Public HorarioVerao As String
     Public ReadOnly Usuarios As New Dictionary(Of String, Usuario)
     ''' <summary>Cartões pelo número; o valor guarda os campos recebidos no ECAR (sem a ação).</summary>
     Public ReadOnly Cartoes As New Dictionary(Of String, String)
@@ -158,6 +160,7 @@ Partial Public Class Terminal
     Private Function AcertarRelogio(ByVal versao As String, ByVal corpo As String) As String
         Dim campos As String() = corpo.Split("]"c)
         DiferencaRelogio = Date.ParseExact(campos(0), "dd/MM/yy HH:mm:ss", CultureInfo.InvariantCulture) - Date.Now
+        HorarioVerao = campos(1) & "]" & campos(2)
         Console.WriteLine("relógio acertado: {0:dd/MM/yyyy HH:mm:ss} (horário de verão {1} a {2})", Relogio, campos(1), campos(2))
         Return Ok("")
     End Function
