@@ -53,7 +53,7 @@ Public Class InnerTestes
 
     <Fact>
     Public Sub CrachaOnlineConhecidoLiberaEDesconhecidoNega()
-        Dim pasta As String = Preparar(0, "CARTAO;E;1234", "CARTAO;S;5555")
+        Dim pasta As String = Preparar(0, "CARTAO;E;1234", "CARTAO;S;5555", "FUNCAO;E;7")
         Dim servidor As Online = IniciarServidor(pasta)
         Try
             Assert.True(Esperar(Function() Enviado(pasta).Contains("Nao cadastrado")))
@@ -67,6 +67,8 @@ Public Class InnerTestes
             Assert.Contains("MENSAGEM ""Joao da Silva   Entrada liberada"" por 3s", resposta)
             Assert.Contains("BIP LONGO", txt.Substring(negado))
             Assert.Contains("MENSAGEM ""0000000000005555Nao cadastrado  "" por 3s", txt.Substring(negado))
+            ' o número de função digitado no teclado é aceito
+            Assert.True(Esperar(Function() Enviado(pasta).Contains("MENSAGEM ""   Funcao  07    Identifique-se "" por 3s")))
             Assert.True(Esperar(Function() Consultar(pasta, "select n_identificador from acessos_negados").Rows.Count = 1))
         Finally
             Finalizar(servidor, pasta)

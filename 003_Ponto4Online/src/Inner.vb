@@ -974,16 +974,16 @@ Friend Class Inner
                                     Dim msg As String = ""
                                     Dim Rejeitar As Boolean = False
                                     ' These checks run in this order and the first match wins:
-                                    ' Origem 5, Origem 7, complemento 65, complemento 35, then an
-                                    ' empty card. Each one shows its message with a long beep and
-                                    ' raises nothing.
+                                    ' Origem 5, Origem 7, complemento 65 with no number keyed,
+                                    ' complemento 35, then an empty card. Each one shows its
+                                    ' message with a long beep and raises nothing.
                                     If Origem = 5 Then
                                         msg = "     Tempo          esgotado    "
                                         Rejeitar = True
                                     ElseIf Origem = 7 Then
                                         msg = " ** LIBERADO **     Saida OK    "
                                         Rejeitar = True
-                                    ElseIf complemento = 65 Then
+                                    ElseIf complemento = 65 AndAlso cartao.ToString = "" Then
                                         msg = "Informe o numero    da funcao   "
                                         Rejeitar = True
                                     ElseIf complemento = 35 Then

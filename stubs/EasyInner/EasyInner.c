@@ -3,6 +3,7 @@
    unidadeNNN.txt: o que acontece na unidade NNN (a unidade existe se o arquivo existe); linhas:
      BATIDA;dd/MM/yy;HH:mm;tipo;cartao   batida off-line na memoria (tipo 11 saida; 10, ou outro abaixo de 12, entrada)
      CARTAO;E|S;cartao  CARTAO2;E|S;cartao  TECLADO;E|S;numero   leituras on-line (leitor 1, leitor 2, teclado)
+     FUNCAO;E;numero                      tecla de função e o número da função digitado no teclado
      GIRO                                 a pessoa gira a catraca liberada   TEMPO   tempo esgotado
    Cada linha sai do arquivo quando a unidade a usa. servidorNNN.txt: o que o servidor enviou. */
 #define _GNU_SOURCE
@@ -262,6 +263,8 @@ B ReceberDadosOnLine(int n, B *origem, B *compl, char *cartao, B *dia, B *mes, B
             *origem = cmd[6] ? 3 : 2; *compl = saida ? 0 : 1;
         } else if (strcmp(cmd, "TECLADO") == 0 && tecl) {
             *origem = 1; *compl = saida ? 67 : 66;
+        } else if (strcmp(cmd, "FUNCAO") == 0 && tecl) {
+            *origem = 1; *compl = 65;
         } else {
             escreve(n, "IGNORADO (%s) %s", strcmp(cmd, "GIRO") == 0 ? "catraca travada" : "entrada nao habilitada", l);
             continue;
