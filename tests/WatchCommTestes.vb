@@ -90,6 +90,12 @@ Public Class WatchCommTestes
             Assert.Null(config.Mensagem)
             c.CancelarComunicacaoMadisDimep(2)
             Assert.False(c.ObterStatusMadisDimep(2, status).Erro)
+            ' com o on-line parado pelo OFF2, a operação vai direto ao relógio
+            Using tcp As New Net.Sockets.TcpClient("127.0.0.1", Online.NUMERO_PORTA_TCP_REC)
+                tcp.GetStream().Write(Text.Encoding.ASCII.GetBytes("OFF2"), 0, 4)
+            End Using
+            Threading.Thread.Sleep(2000)
+            Assert.False(c.EnviarDataHoraMadisDimep(2).Erro)
         Finally
             wcf.FecharCanalComunicacaoOnline()
             servidor.Finalizar()

@@ -392,9 +392,9 @@ Public Class WatchCommOnline
     Private Sub PausarOnline() Implements EquipamentoOnline.PausarOnline
         m_pausarOnline = True
 
-        ' Blocks until the polling thread acknowledges. Only that thread sets m_onlinePausado, so
-        ' callers need it running.
-        While Not m_onlinePausado
+        ' Blocks until the polling thread acknowledges. Only that thread sets m_onlinePausado; with
+        ' no thread running (before IniciarOnline or after PararOnline) there is nothing to wait for.
+        While Not m_onlinePausado AndAlso m_threadOnline IsNot Nothing
             Thread.Sleep(100)
         End While
     End Sub
