@@ -379,7 +379,12 @@ Public Class BiometriaGalnelia
 
         Dim tarefas As New List(Of Thread)
         Dim quantosProcessadores As Integer = 1
-        If m_listaTemplates.Count > 200 Then
+        Dim pessoaId As Integer
+        Dim listaTemplates As List(Of DadosTemplateOnline)
+        SyncLock m_listaTemplates
+            listaTemplates = New List(Of DadosTemplateOnline)(m_listaTemplates)
+        End SyncLock
+        If listaTemplates.Count > 200 Then
             quantosProcessadores = Environment.ProcessorCount
         End If
 
@@ -387,19 +392,19 @@ Public Class BiometriaGalnelia
             Dim auxCont As Integer = cont - 1
             Dim t As New Thread(Sub()
                                     'define qual o intervalo de digitais cada thread vai ler
-                                    Dim qtdePorThread As Integer = Math.Ceiling(m_listaTemplates.Count / quantosProcessadores)
+                                    Dim qtdePorThread As Integer = Math.Ceiling(listaTemplates.Count / quantosProcessadores)
                                     Dim digitalInicial As Integer = (qtdePorThread * auxCont)
-                                    Dim digitalFinal As Integer = If(digitalInicial + qtdePorThread >= m_listaTemplates.Count, m_listaTemplates.Count - 1, digitalInicial + qtdePorThread - 1)
+                                    Dim digitalFinal As Integer = If(digitalInicial + qtdePorThread >= listaTemplates.Count, listaTemplates.Count - 1, digitalInicial + qtdePorThread - 1)
                                     For cont2 As Integer = digitalInicial To digitalFinal
                                         'já achou
-                                        If m_pessoaId > 0 Then Return
+                                        If pessoaId > 0 Then Return
                                         'confere o ID
-                                        If m_listaTemplates(cont2).DigitalId = digitalIdIgnorar Then Continue For
+                                        If listaTemplates(cont2).DigitalId = digitalIdIgnorar Then Continue For
                                         Dim score As Integer
                                         Try
-                                            Dim resultado As Integer = m_griauleCore.Verify(m_listaTemplates(cont2).Template, template, score)
+                                            Dim resultado As Integer = m_griauleCore.Verify(listaTemplates(cont2).Template, template, score)
                                             If resultado = 1 Then
-                                                m_pessoaId = m_listaTemplates(cont2).PessoaId
+                                                pessoaId = listaTemplates(cont2).PessoaId
                                             End If
                                         Catch ex As Exception
                                             Log.GravaLog(ex)
@@ -409,7 +414,6 @@ Public Class BiometriaGalnelia
             tarefas.Add(t)
         Next
 
-        m_pessoaId = 0
         For Each t As Thread In tarefas
             t.Start()
         Next
@@ -420,7 +424,7 @@ Public Class BiometriaGalnelia
             End If
         Next
 
-        Return m_pessoaId
+        Return pessoaId
 
     End Function
 
@@ -645,33 +649,35 @@ Public Class BiometriaGalnelia
     Private Sub CarregarTemplates()
 
         Try
-            m_listaTemplates.Clear()
+            SyncLock m_listaTemplates
+                m_listaTemplates.Clear()
 
-            Dim sql As New StringBuilder
-            sql.Append("select id, funcionario_id, ")
-            sql.Append(m_campoDigital)
-            sql.Append(", template_qualidade from funcionarios_digitais ")
-            sql.Append("where ")
-            sql.Append(m_campoDigital)
-            sql.Append(" is not null and template_qualidade > 0 and tipo_biometria = ")
-            sql.Append(CType(TiposBiometrias.Galnelia, Integer))
-            sql.Append(" order by id")
-            Using dt As DataTable = m_consultas.RetornaTabela(sql.ToString)
-                m_ultQuantidadeDigitais = dt.Rows.Count
-                If m_ultQuantidadeDigitais > 0 Then
-                    m_ultIdDigitais = dt.Rows(dt.Rows.Count - 1)("id")
-                Else
-                    m_ultIdDigitais = 0
-                End If
-                For Each dr As DataRow In dt.Rows
-                    Dim current As New FingerprintTemplate
-                    current.Buffer = Me.CorrigirRetornoTemplate(dr(m_campoDigital))
-                    current.Size = current.Buffer.Length
-                    current.Quality = dr("template_qualidade")
-                    Dim templateInfos As New DadosTemplateOnline(dr("id"), dr("funcionario_id"), current)
-                    m_listaTemplates.Add(templateInfos)
-                Next
-            End Using
+                Dim sql As New StringBuilder
+                sql.Append("select id, funcionario_id, ")
+                sql.Append(m_campoDigital)
+                sql.Append(", template_qualidade from funcionarios_digitais ")
+                sql.Append("where ")
+                sql.Append(m_campoDigital)
+                sql.Append(" is not null and template_qualidade > 0 and tipo_biometria = ")
+                sql.Append(CType(TiposBiometrias.Galnelia, Integer))
+                sql.Append(" order by id")
+                Using dt As DataTable = m_consultas.RetornaTabela(sql.ToString)
+                    m_ultQuantidadeDigitais = dt.Rows.Count
+                    If m_ultQuantidadeDigitais > 0 Then
+                        m_ultIdDigitais = dt.Rows(dt.Rows.Count - 1)("id")
+                    Else
+                        m_ultIdDigitais = 0
+                    End If
+                    For Each dr As DataRow In dt.Rows
+                        Dim current As New FingerprintTemplate
+                        current.Buffer = Me.CorrigirRetornoTemplate(dr(m_campoDigital))
+                        current.Size = current.Buffer.Length
+                        current.Quality = dr("template_qualidade")
+                        Dim templateInfos As New DadosTemplateOnline(dr("id"), dr("funcionario_id"), current)
+                        m_listaTemplates.Add(templateInfos)
+                    Next
+                End Using
+            End SyncLock
 
         Catch ex As Exception
             Log.GravaLog(ex)
@@ -709,14 +715,16 @@ Public Class BiometriaGalnelia
                 If dt.Rows.Count > 0 Then
                     m_ultQuantidadeDigitais += dt.Rows.Count
                     m_ultIdDigitais = dt.Rows(dt.Rows.Count - 1)("id")
-                    For Each dr As DataRow In dt.Rows
-                        Dim current As New FingerprintTemplate
-                        current.Buffer = Me.CorrigirRetornoTemplate(dr(m_campoDigital))
-                        current.Size = current.Buffer.Length
-                        current.Quality = dr("template_qualidade")
-                        Dim templateInfos As New DadosTemplateOnline(dr("id"), dr("funcionario_id"), current)
-                        m_listaTemplates.Add(templateInfos)
-                    Next
+                    SyncLock m_listaTemplates
+                        For Each dr As DataRow In dt.Rows
+                            Dim current As New FingerprintTemplate
+                            current.Buffer = Me.CorrigirRetornoTemplate(dr(m_campoDigital))
+                            current.Size = current.Buffer.Length
+                            current.Quality = dr("template_qualidade")
+                            Dim templateInfos As New DadosTemplateOnline(dr("id"), dr("funcionario_id"), current)
+                            m_listaTemplates.Add(templateInfos)
+                        Next
+                    End SyncLock
                 End If
             End Using
 
