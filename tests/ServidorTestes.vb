@@ -89,6 +89,33 @@ Public Class ServidorTestes
     End Sub
 
     <Fact>
+    Public Sub CapturaPeloClienteCadastraComparaEFalhaQuandoOServidorPara()
+        Iniciar()
+        Dim bio As New BiometriaGalnelia(m_pasta)
+        Try
+            Dim cadastro As Task(Of BiometriaGalnelia.TemplateScanner) = Task.Run(Function() bio.CapturaUma())
+            Thread.Sleep(3000)
+            PorDedo("ana1", 1)
+            Assert.Equal(CInt(BiometriaGalnelia.QualidadeBiometria.Alta), cadastro.Result.Qualidade)
+            ' a comparação depois de um cadastramento só lê o dedo, sem estado de cadastramento
+            Dim comparacao As Task(Of BiometriaGalnelia.TemplateScanner) = Task.Run(Function() bio.CapturaUma(cadastro.Result.Template))
+            Thread.Sleep(3000)
+            PorDedo("ana2", 1)
+            Assert.Equal(0, comparacao.Result.Qualidade)
+            ' o servidor para durante a captura: a falha da chamada volta como falha da captura
+            Dim semServidor As Task(Of BiometriaGalnelia.TemplateScanner) = Task.Run(Function() bio.CapturaUma())
+            Thread.Sleep(3000)
+            m_servidor.Finalizar()
+            ' a resposta não vem, e a chamada falha no tempo limite do canal (1 min)
+            Assert.True(semServidor.Wait(90000))
+            Assert.True(semServidor.Result.Falha)
+            Assert.Equal("Houve um erro ao comunicar com o servidor", semServidor.Result.MensagemFalha)
+        Finally
+            Parar()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub LiberarAcessoCancelarCapturaEControleOffOn()
         Iniciar()
         Try

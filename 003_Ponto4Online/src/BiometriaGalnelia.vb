@@ -930,14 +930,21 @@ Public Class BiometriaGalnelia
             End If
             Dim canal As IServidorComunicacao = CriaCanalComunicacaoOnline()
             Dim pronto As Boolean = False
+            Dim erro As Exception = Nothing
             canal.BeginCapturarUmaDigital(templateComparar, m_fazerCadastramentoDigital, Sub(e As IAsyncResult)
-                                                                                             dadosTemplate = canal.EndCapturarUmaDigital(e)
+                                                                                             Try
+                                                                                                 dadosTemplate = canal.EndCapturarUmaDigital(e)
+                                                                                             Catch ex As Exception
+                                                                                                 erro = ex
+                                                                                             End Try
                                                                                              pronto = True
                                                                                          End Sub, Nothing)
             While Not pronto
                 Thread.Sleep(50)
                 Application.DoEvents()
             End While
+            'a falha da chamada vai para os tratamentos abaixo
+            If erro IsNot Nothing Then Throw erro
 
             If dadosTemplate.BytesImagem IsNot Nothing Then
                 dadosTemplate.Imagem = Drawing.Image.FromStream(New MemoryStream(dadosTemplate.BytesImagem))
@@ -1055,6 +1062,8 @@ Public Class BiometriaGalnelia
 
         If TemplateComparar Is Nothing Then
             m_fazerCadastramentoDigital = True
+        Else
+            m_fazerCadastramentoDigital = False
         End If
 
         Return CapturaDigitalSecBio(TemplateComparar)
