@@ -195,6 +195,28 @@ Public Class HenryPrismaTestes
         Assert.Null(status)
     End Sub
 
+    Private Shared Sub EnviarAoServidor(ByVal texto As String)
+        Using tcp As New TcpClient("127.0.0.1", Online.NUMERO_PORTA_TCP_REC)
+            tcp.GetStream().Write(Text.Encoding.ASCII.GetBytes(texto), 0, texto.Length)
+        End Using
+        Threading.Thread.Sleep(2000)
+    End Sub
+
+    <Fact>
+    Public Sub SessaoComOOnlineDesligadoPeloOffNaoFicaEsperando()
+        EnviarAoServidor("OFF18")
+        Try
+            Dim conectar As Threading.Tasks.Task(Of ResultadoConectar) = Threading.Tasks.Task.Run(Function() amb.Canal.Conectar("18\127.0.0.1\3018\1\0\\\0\127.0.0.1\2\0\1"))
+            ' o online parado soltou a ligação com o relógio: a sessão volta sem conectar
+            Assert.True(conectar.Wait(15000))
+            Assert.Equal(ResultadoConectar.NaoConectado, conectar.Result)
+            amb.Canal.Desconectar("18")
+        Finally
+            EnviarAoServidor("ON18")
+        End Try
+        Assert.True(Esperar(Function() amb.Servidor.RetornaStatusComunicacao(1), 30))
+    End Sub
+
     <Fact>
     Public Sub LoginComSenhaErradaERecusadoEOOnlineContinua()
         Assert.Equal(ResultadoConectar.FalhaAutenticacao, Sessao("26", "errada", Nothing))

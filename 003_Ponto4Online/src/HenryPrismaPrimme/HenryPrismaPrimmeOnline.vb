@@ -498,11 +498,11 @@ Namespace HenryPrismaPrimme
         ''' </summary>
         ''' <remarks></remarks>
         Private Sub PausarOnline() Implements EquipamentoOnline.PausarOnline
-            ' Returns only after MonitorarOnline has seen the flag, so the polling thread must be
-            ' running.
+            ' Returns after MonitorarOnline has seen the flag, or at once when no polling thread is
+            ' running (before IniciarOnline or after PararOnline).
             devePausarOnline = True
 
-            Do While (Not onlinePausado)
+            Do While (Not onlinePausado) AndAlso threadOnline IsNot Nothing
                 ' Espera o sistema pausar o online para liberar a comunicação
                 System.Threading.Thread.Sleep(100)
             Loop
